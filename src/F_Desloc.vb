@@ -53,7 +53,7 @@ Partial Public Class F_Desloc
 
         'INICIO
 
-        dtp_DataIni = New QuerieCF_Objs.Querie_DTPicker.Q_DateTimePicker
+        dtp_DataIni = New RenvotiaCF_Objs.Renvotia_DTPicker.Q_DateTimePicker
 
         ' InitializeComponent must run first, because the picker copies the designer label's
         ' Location and Size. Otherwise the label does not exist yet and the picker would land at
@@ -72,9 +72,9 @@ Partial Public Class F_Desloc
 
         ' The format is set to custom after the picker is placed on the form, and the same is done
         ' for dtp_DataFim below. Both date pickers must stay configured alike.
-        dtp_DataIni.Format = QuerieCF_Objs.Querie_DTPicker.DateTimePickerFormat.custom
+        dtp_DataIni.Format = RenvotiaCF_Objs.Renvotia_DTPicker.DateTimePickerFormat.custom
 
-        dtp_DataFim = New QuerieCF_Objs.Querie_DTPicker.Q_DateTimePicker
+        dtp_DataFim = New RenvotiaCF_Objs.Renvotia_DTPicker.Q_DateTimePicker
 
         With dtp_DataFim
             .Location = lbl_DataFim.Location
@@ -85,7 +85,7 @@ Partial Public Class F_Desloc
             .Parent.Controls.Remove(lbl_DataFim)
         End With
 
-        dtp_DataFim.Format = QuerieCF_Objs.Querie_DTPicker.DateTimePickerFormat.custom
+        dtp_DataFim.Format = RenvotiaCF_Objs.Renvotia_DTPicker.DateTimePickerFormat.custom
     End Sub
 
     ''' <summary>
@@ -157,8 +157,8 @@ Partial Public Class F_Desloc
 #End Region
 
 #Region " Controlos DataTimePicker "
-    Private WithEvents dtp_DataIni As QuerieCF_Objs.Querie_DTPicker.Q_DateTimePicker
-    Private WithEvents dtp_DataFim As QuerieCF_Objs.Querie_DTPicker.Q_DateTimePicker
+    Private WithEvents dtp_DataIni As RenvotiaCF_Objs.Renvotia_DTPicker.Q_DateTimePicker
+    Private WithEvents dtp_DataFim As RenvotiaCF_Objs.Renvotia_DTPicker.Q_DateTimePicker
 #End Region
 
 #Region " Rotatividade "

@@ -18,7 +18,7 @@ Public Class F_SerialNum
     Public fResult As Boolean
     Private emAtivacao As Boolean
     Private Server As ws_Activacao.GerarCodigos
-    Private m_Progress As PocketVision.ProgressControl
+    Private m_Progress As SynoVo.ProgressControl
 
     Public Sub New()
         MyBase.New()
@@ -46,7 +46,7 @@ Public Class F_SerialNum
 
             ' The progress control exists only in activation mode. pic_OnLine is visible only in
             ' that mode too, so m_Progress is set whenever pic_OnLine_Click runs.
-            m_Progress = New PocketVision.ProgressControl
+            m_Progress = New SynoVo.ProgressControl
             m_Progress.Top = 94
             Me.Controls.Add(m_Progress)
 
@@ -353,12 +353,12 @@ Public Class F_SerialNum
                     ' Each registry write has its own Try, so a failure in one does not stop the
                     ' other write or the success path.
                     Try
-                        RegKeySoftwareQuerie.SetKeyValue("KL v2.1", EncDec(gActiveID, -3), "ActiveID")
+                        RegKeySoftwareRenvotia.SetKeyValue("KL v2.1", EncDec(gActiveID, -3), "ActiveID")
                     Catch ex As Exception
                     End Try
 
                     Try
-                        RegKeySoftwareQuerie.SetKeyValue("KL v2.1", False, "Block")
+                        RegKeySoftwareRenvotia.SetKeyValue("KL v2.1", False, "Block")
                     Catch ex As Exception
                     End Try
 

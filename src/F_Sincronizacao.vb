@@ -43,7 +43,7 @@ Public Class F_Sincronizacao
                 Try
                     M_FuncoesGerais.ShowWaitCursor(True)
                     ' Cria nova ligaçao ao servidor
-                    RenvotiaDB = New SqlConnection("data source=" & txb_Servidor.Text.Trim & "; user id= " & EncDec("<encoded-user-id>") & "; password= " & EncDec("<encoded-password>") & "; initial catalog=" & txb_BaseDados.Text.Trim & "; persist security info=True;packet size=4096; Connect Timeout = 30;")
+                    RenvotiaDB = New SqlConnection("data source=" & txb_Servidor.Text.Trim & "; user id= " & EncDec("<encoded-user-id>", 3) & "; password= " & EncDec("<encoded-password>", 3) & "; initial catalog=" & txb_BaseDados.Text.Trim & "; persist security info=True;packet size=4096; Connect Timeout = 30;")
                     RenvotiaDB.Open()
 
                     If showMSG Then

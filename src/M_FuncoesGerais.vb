@@ -294,12 +294,12 @@ Module M_FuncoesGerais
 
     ' Caminho onde está a aplicação
     Public Function GetAppPath() As String
-        Dim strPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+        Dim strPath As String = New Uri(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase).LocalPath
 
-        If strPath.LastIndexOf("\") = -1 Then
-            strPath = "\"
+        If strPath.LastIndexOf(Path.DirectorySeparatorChar) = -1 Then
+            strPath = Path.DirectorySeparatorChar
         Else
-            strPath = strPath.Substring(0, strPath.LastIndexOf("\") + 1)
+            strPath = strPath.Substring(0, strPath.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         End If
 
         Return strPath
@@ -425,7 +425,7 @@ Module M_FuncoesGerais
         End If
 
         If Ano.Trim <> "" Then
-            If Day(DateSerial(CInt(Ano), 2, 29)) = 29 Then
+            If DateAndTime.Day(DateSerial(CInt(Ano), 2, 29)) = 29 Then
                 Select Case CInt(CEmpty(Mes, "0"))
                     Case 2
                         If Dia.Trim = "" Then

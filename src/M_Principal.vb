@@ -4,8 +4,9 @@ Imports system.Data.SqlClient
 
 Module M_Principal
     Public QuerieDBCE As New SqlCeConnection("data source = " & GetAppPath() & BDNome & "; Password = " & EncDec("", -1).Trim)
+    Public RenvotiaDBCE As SqlCeConnection = QuerieDBCE
     Public QuerieEngCE As SqlCeEngine
-    Public QuerieDB As SqlConnection
+    Public RenvotiaDB As SqlConnection
     Public SyncOrder As Short = 0
     Public LoadResGlobal, LoadResGeral As Global.System.Resources.ResourceManager
     Public DataSep, DecSep As String
@@ -235,8 +236,8 @@ Module M_Principal
     Public Function InfoDefaultPC() As Boolean
         Try
             Dim CmdAux As SqlCommand
-            If QuerieDB.State = ConnectionState.Closed Then QuerieDB.Open()
-            CmdAux = New SqlCommand("", QuerieDB)
+            If RenvotiaDB.State = ConnectionState.Closed Then RenvotiaDB.Open()
+            CmdAux = New SqlCommand("", RenvotiaDB)
             CmdAux.CommandText = "INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) " & _
                                  "VALUES ('B6A1D28D-155D-41DB-9FB6-83496F0CBDBA', 0.99, 0.02, 0)"
             CmdAux.ExecuteNonQuery()
