@@ -382,7 +382,7 @@ Partial Class F_Abastec
         'F_Abastec
         '
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.ClientSize = New System.Drawing.Size(234, 275)
+        Me.ClientSize = New System.Drawing.Size(234, 300)
         Me.Controls.Add(Me.pic_SearchMode)
         Me.Controls.Add(Me.cmb_Veiculo)
         Me.Controls.Add(Me.lbl_Veiculo)
@@ -392,6 +392,7 @@ Partial Class F_Abastec
         Me.Controls.Add(Me.pnl_Grelha)
         Me.Controls.Add(Me.pic_Grelha)
         Me.Controls.Add(Me.pic_Form)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.ToolBar1)
         Me.Menu = Me.MainMenu1
         Me.MinimizeBox = False

@@ -150,6 +150,9 @@ Public Class F_Abastec
         lbl_Veiculo.Text = ""
 
         dGrid.DataSource = Dt_Grid
+        ' The grid's window is made now, while its panel is hidden: under Mono a DataGrid
+        ' without one does not follow the rows that Fill adds, and UnSelect(RegNum) then fails.
+        Dim hGrid As IntPtr = dGrid.Handle
 
         dGrid.HeaderForeColor = System.Drawing.Color.Black
 
@@ -648,7 +651,6 @@ Public Class F_Abastec
 
                 Case 1
                     EmPesq = False
-                    RegNum = 0
                     chk_Data.Visible = False
                     pic_SearchMode.Visible = False
                     chk_Cheio.Enabled = True
@@ -693,8 +695,9 @@ Public Class F_Abastec
 
         ShowWaitCursor(True)
 
-        ' MostraReg stops cmb_Combustivel_SelectedIndexChanged from treating the change as a user
-        ' edit and overwriting the stored unit cost.
+        ' MostraReg stops cmb_Combustivel_SelectedIndexChanged and dtp_Data_ValueChanged from
+        ' treating the change as a user edit (overwriting the stored unit cost, or showing the edit
+        ' buttons while browsing).
         MostraReg = True
         lbl_TotalReg.Text = CStr(RegNum + 1) & "/" & CStr(Dt_Main.Rows.Count)
 
@@ -997,9 +1000,10 @@ Public Class F_Abastec
                                                             ", " & MainTableKeys
                     mFind = Dt_Main.DefaultView.Find(RowIdx)
 
-                    ' When the new row is not found, or Find throws and the empty Catch below
-                    ' swallows it, RegNum keeps its old value.
-                    If mFind <> -1 Then RegNum = mFind
+                    ' The view's index is mapped back to the row's place in Dt_Main, which is
+                    ' sorted the other way. When the new row is not found, or Find throws and the
+                    ' empty Catch below swallows it, RegNum keeps its old value.
+                    If mFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(mFind).Row)
 
                 End If
 
@@ -1170,9 +1174,9 @@ Public Class F_Abastec
 
     ''' <summary>
     ''' Returns 0 when matches were loaded and the first is shown; 1 when nothing was entered (the
-    ''' full list is reloaded) or no match was found and the user declined to retry (the edit is
-    ''' cancelled); 2 when no match was found and the user wants to enter new criteria. The
-    ''' full-tank box is never part of the criteria.
+    ''' full list is reloaded and its first shown) or no match was found and the user declined to
+    ''' retry (the edit is cancelled); 2 when no match was found and the user wants to enter new
+    ''' criteria. The full-tank box is never part of the criteria.
     ''' </summary>
     Private Function Pesquisar() As Short
         ' Preparar o texto de pesquisa
@@ -1277,6 +1281,7 @@ Public Class F_Abastec
             Adp_Main.SelectCommand.CommandText = strAdp_Main
             Dt_Main.Rows.Clear()
             Adp_Main.Fill(Dt_Main)
+            RegNum = 0
             MostraRegistos()
         Else
 
@@ -1585,6 +1590,7 @@ Public Class F_Abastec
                 Dt_Main.PrimaryKey = New DataColumn() {Dt_Main.Columns(MainTableKeys)}
 
                 RegNum = 0
+                Filtro = ""
                 CarregarGrid(Filtro)
                 pnl_Alteravel.Enabled = True
 
@@ -1628,7 +1634,7 @@ Public Class F_Abastec
 
     Private Sub dtp_Data_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtp_Data.ValueChanged
 
-        If EmPesq = True Then Return
+        If EmPesq = True Or MostraReg = True Then Return
 
         If InfoAlt = False Then
             InfoAlt = True
@@ -1938,8 +1944,9 @@ Public Class F_Abastec
 
     Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         dGrid.Select(dGrid.CurrentCell.RowNumber)
-        ' The counter uses the grid's row number against Dt_Main's count, which again assumes both
-        ' tables hold the same rows.
+        ' In grid view RegNum follows the grid's row, so Delete and the navigation buttons act on
+        ' it. Both this and the counter assume Dt_Grid and Dt_Main hold the same rows.
+        If ModoGrid Then RegNum = dGrid.CurrentCell.RowNumber
         lbl_TotalReg.Text = CStr(dGrid.CurrentCell.RowNumber + 1) & "/" & _
                                         CStr(Dt_Main.Rows.Count)
     End Sub

@@ -18,7 +18,11 @@ Namespace OpenNETCF.WinAPI
         ' Opens the file with this desktop's opener; a missing file raises FileNotFoundException
         Public Shared Sub ShellExecute(ByVal FileName As String, ByVal Parameters As String)
             If Not File.Exists(FileName) Then Throw New FileNotFoundException("File not found: " & FileName, FileName)
-            Diagnostics.Process.Start("xdg-open", """" & FileName & """ " & Parameters)
+            Dim Abrir As New Diagnostics.ProcessStartInfo("xdg-open", """" & FileName & """ " & Parameters)
+            Abrir.UseShellExecute = False
+            Abrir.RedirectStandardOutput = True
+            Abrir.RedirectStandardError = True
+            Diagnostics.Process.Start(Abrir)
         End Sub
 
         Public Shared Function GetSystemFolderPath(ByVal Folder As SystemFolders) As String

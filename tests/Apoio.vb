@@ -8,6 +8,7 @@ Public Module Apoio
     Public Mensagens As New List(Of String)
     Private Respostas As New Queue(Of MsgBoxResult)
     Private WithEvents Vigia As Timer
+    Private Respondidas As New HashSet(Of Form)
 
     ' Estado de uma instalação nova: sem base de dados nem registo, depois o arranque do programa
     Public Sub NovoArranque(Optional ByVal Idioma As String = "en")
@@ -59,13 +60,13 @@ Public Module Apoio
 
     Private Sub Vigia_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Vigia.Tick
         For Each Janela As Form In New List(Of Form)(Application.OpenForms.Cast(Of Form))
-            If Janela.GetType.Name = "MessageBoxForm" AndAlso Janela.Visible Then
-                Dim Texto As Object = Janela.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Janela)
-                Mensagens.Add(CStr(Texto))
-                Dim Desejado As DialogResult = DialogResult.None
-                If Respostas.Count > 0 Then Desejado = CType(Respostas.Dequeue(), DialogResult)
+            If Janela.GetType.Name = "MessageBoxForm" AndAlso Janela.Visible AndAlso Not Respondidas.Contains(Janela) Then
+                Respondidas.Add(Janela)
+                Mensagens.Add(CStr(Janela.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Janela)))
+                Dim Desejado As String = ""
+                If Respostas.Count > 0 Then Desejado = Respostas.Dequeue().ToString
                 For Each Botao As Control In Janela.Controls
-                    If TypeOf Botao Is Button AndAlso (Desejado = DialogResult.None OrElse CType(Botao, Button).DialogResult = Desejado) Then
+                    If TypeOf Botao Is Button AndAlso (Desejado = "" OrElse Botao.Text.Replace("&", "") = Desejado) Then
                         CType(Botao, Button).PerformClick()
                         Exit For
                     End If

@@ -1,0 +1,88 @@
+' Abastecimentos (F_Abastec): um abastecimento guardado pelo ecrã, e as regras em que assenta
+Public Class AbastecTests
+
+    Private Shared ReadOnly Veiculo As New Guid("7E2B9A41-6C3D-4F58-8A1E-2B3C4D5E6F70")
+
+    ' Base de dados nova com um veículo a gasóleo (0,69 por litro) a 10000 km e os abastecimentos
+    ' dados (data, km); o ecrã aberto como o menu, o veículo escolhido (abre a pesquisa, que acaba
+    ' em Ok sem critérios) e um abastecimento novo: data de hoje, o combustível do veículo e o seu preço
+    Private Function Preparar(ByVal ParamArray Anteriores() As Object) As F_Abastec
+        NovoArranque()
+        Executar("INSERT INTO Veiculos (ve_Cod, ve_Marca, ve_Modelo, ve_Matricula, ve_Km, ve_Miles, ve_Combust, ve_KmIni, ve_MiIni) " &
+                 "VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)", Veiculo, "Seat", "Ibiza", "11-AA-22", 10000, 6215,
+                 New Guid("440B3620-D04E-40B0-BCF9-AF2DC6420D7D"), 0, 0)
+        For i As Integer = 0 To Anteriores.Length - 1 Step 2
+            Executar("INSERT INTO Abastecimentos (ab_Cod, ab_Veiculo, ab_Data, ab_Km, ab_Miles, ab_CustoL, ab_CustoG, ab_Combust, " &
+                     "ab_Litros, ab_Galoes, ab_DepCheio, ab_ValorL, ab_ValorG) VALUES (?, ?, ?, ?, 0, 1, 1, ?, 30, 6, 1, 30, 6)",
+                     Guid.NewGuid, Veiculo, Anteriores(i), Anteriores(i + 1), New Guid("440B3620-D04E-40B0-BCF9-AF2DC6420D7D"))
+        Next
+
+        Dim Abastec As New F_Abastec
+        Assert.True(Abastec.Iniform())
+        Abastec.Show()
+        IniciarVigia()
+        Abastec.cmb_Veiculo.SelectedIndex = 0
+        BotaoBarra(Abastec.ToolBar1, 6) ' Ok
+        BotaoBarra(Abastec.ToolBar1, 8) ' Novo
+        Return Abastec
+    End Function
+
+    <Fact>
+    Public Sub AbastecimentoGuardaAsDuasUnidadesESobeOOdometroDoVeiculo()
+        Dim Abastec As F_Abastec = Preparar(Today.AddDays(-7), 9500)
+        Assert.Equal("0.69", Abastec.txb_CustoLtr.Text.Replace(DecSep, "."))
+
+        Abastec.txb_NKm.Text = "10500"
+        Abastec.txb_Quantidade.Text = "40"
+        Chamar(Abastec, "txb_Quant_KeyUp", Abastec.txb_Quantidade, Nothing) ' total automático
+        Assert.Equal("27.6", Abastec.txb_Total.Text.Replace(DecSep, "."))
+        BotaoBarra(Abastec.ToolBar1, 9) ' Gravar
+
+        Dim Galoes As Single = Conversoes(3, 40), CustoG As Single = Conversoes(3, 0.69), ValorG As Single = Conversoes(3, 27.6)
+        Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Abastecimentos WHERE del=0 AND ins=1 AND ab_Veiculo=? AND ab_Km=10500 AND ab_Miles=? " &
+                                     "AND ab_Litros=40 AND ABS(ab_Galoes-?)<0.001 AND ABS(ab_CustoL-0.69)<0.001 AND ABS(ab_CustoG-?)<0.001 " &
+                                     "AND ABS(ab_ValorL-27.6)<0.001 AND ABS(ab_ValorG-?)<0.001",
+                                     Veiculo, CInt(Conversoes(1, 10500)), Galoes, CustoG, ValorG)))
+        Assert.Equal(10500, CInt(Escalar("SELECT ve_Km FROM Veiculos WHERE ve_Cod=?", Veiculo)))
+        Assert.Equal(CInt(Conversoes(1, 10500)), CInt(Escalar("SELECT ve_Miles FROM Veiculos WHERE ve_Cod=?", Veiculo)))
+        ' O ecrã mostra o abastecimento guardado, o mais recente dos dois
+        Assert.Equal("1/2", Abastec.lbl_TotalReg.Text)
+        Assert.Equal("10500", Abastec.txb_NKm.Text)
+        Abastec.Close()
+    End Sub
+
+    <Fact>
+    Public Sub OdometroForaDosAbastecimentosVizinhosERecusado()
+        Dim Abastec As F_Abastec = Preparar(Today.AddDays(-10), 9000, Today.AddDays(-2), 9800)
+        CType(Campo(Abastec, "_dtp_Data"), DateTimePicker).Value = Today.AddDays(-5)
+        Abastec.txb_Quantidade.Text = "40"
+        Abastec.txb_Total.Text = "27.6"
+        Dim Recusa As String = SubstituirTexto(Abastec.LoadResLocal.GetString("en_OdomInv"), vbCrLf)
+
+        For Each Km As String In New String() {"8900", "9900"} ' abaixo do anterior, acima do seguinte
+            Mensagens.Clear()
+            Abastec.txb_NKm.Text = Km
+            BotaoBarra(Abastec.ToolBar1, 9)
+            Assert.Equal(New String() {Recusa}, Mensagens.ToArray())
+        Next
+        Assert.Equal(2, CInt(Escalar("SELECT COUNT(1) FROM Abastecimentos")))
+        Assert.Equal(10000, CInt(Escalar("SELECT ve_Km FROM Veiculos")))
+        BotaoBarra(Abastec.ToolBar1, 11) ' Cancelar: o abastecimento novo é deitado fora
+        Abastec.Close()
+    End Sub
+
+    <Fact>
+    Public Sub AbastecimentoSemQuantidadeNaoGuardaNada()
+        Dim Abastec As F_Abastec = Preparar(Today.AddDays(-7), 9500)
+        Abastec.txb_NKm.Text = "10500"
+        Abastec.txb_Total.Text = "27.6"
+        BotaoBarra(Abastec.ToolBar1, 9)
+
+        Assert.Contains(Mensagens, Function(m) m.Contains(LoadResGlobal.GetString("en_ValQuant")))
+        Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Abastecimentos")))
+        Assert.Equal(10000, CInt(Escalar("SELECT ve_Km FROM Veiculos")))
+        BotaoBarra(Abastec.ToolBar1, 11)
+        Abastec.Close()
+    End Sub
+
+End Class
