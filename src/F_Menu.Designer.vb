@@ -134,7 +134,7 @@ Partial Public Class F_Menu
         '
         'mnu_OnLine
         '
-        Me.mnu_OnLine.Enabled = False
+        Me.mnu_OnLine.Enabled = True
         Me.mnu_OnLine.Text = "Actualização On-line"
         '
         'mnu_Sincroniz
