@@ -901,19 +901,20 @@ Public Class F_Abastec
                 milesReal = CInt(GetPureValue(txb_NKm.Text))
             End If
 
-            ' Quantity, unit cost and total are likewise stored in litres and gallons, using
-            ' Conversoes(3, ...) from litres and Conversoes(4, ...) from gallons.
+            ' Quantity and unit cost are likewise stored in litres and gallons: a quantity in
+            ' litres is Conversoes(3, ...) gallons, a price per litre Conversoes(4, ...) per gallon;
+            ' the total paid is the same in both.
             If App_Ltr = True Then
                 quanLtr = CSng(GetPureValue(txb_Quantidade.Text))
                 CustoLtr = CSng(GetPureValue(txb_CustoLtr.Text))
                 TotalLtr = CSng(GetPureValue(txb_Total.Text))
                 quanGal = Conversoes(3, CSng(GetPureValue(txb_Quantidade.Text)))
-                CustoGal = Conversoes(3, CSng(GetPureValue(txb_CustoLtr.Text)))
-                TotalGal = Conversoes(3, CSng(GetPureValue(txb_Total.Text)))
+                CustoGal = Conversoes(4, CSng(GetPureValue(txb_CustoLtr.Text)))
+                TotalGal = TotalLtr
             Else
                 quanLtr = Conversoes(4, CSng(GetPureValue(txb_Quantidade.Text)))
-                CustoLtr = Conversoes(4, CSng(GetPureValue(txb_CustoLtr.Text)))
-                TotalLtr = Conversoes(4, CSng(GetPureValue(txb_Total.Text)))
+                CustoLtr = Conversoes(3, CSng(GetPureValue(txb_CustoLtr.Text)))
+                TotalLtr = CSng(GetPureValue(txb_Total.Text))
                 quanGal = CSng(txb_Quantidade.Text)
                 CustoGal = CSng(txb_CustoLtr.Text)
                 TotalGal = CSng(txb_Total.Text)

@@ -215,8 +215,7 @@ Public Class F_Config
     Private Function SavInfo() As Boolean
 
         ShowWaitCursor(True)
-        If Validar() = True Then
-        End If
+        If Validar() = True Then Return True
 
         Dim ConvQuerieSQLCE As New SqlCeCommand
         ConvQuerieSQLCE.Connection = QuerieDBCE
@@ -241,69 +240,69 @@ Public Class F_Config
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
                  Replace(CStr(CSng(CEmpty(txb_Super.Text, "0"))), DecSep, ".") & _
                  ", AuxComb_CustoG = " & _
-                 Replace(CStr(Conversoes(3, CSng(CEmpty(txb_Super.Text, "0")))), DecSep, ".") & _
+                 Replace(CStr(Conversoes(4, CSng(CEmpty(txb_Super.Text, "0")))), DecSep, ".") & _
                  ", upd=1 WHERE AuxComb_Res = 0"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
                               Replace(CStr(CSng(CEmpty(txb_95.Text, "0"))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
-                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_95.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_95.Text, "0")))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 1"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
                               Replace(CStr(CSng(CEmpty(txb_98.Text, "0"))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
-                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_98.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_98.Text, "0")))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 2"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
                               Replace(CStr(CSng(CEmpty(txb_Gasoleo.Text, "0"))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
-                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_Gasoleo.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_Gasoleo.Text, "0")))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 3"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
                               Replace(CStr(CSng(CEmpty(txb_GPL.Text, "0"))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
-                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_GPL.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_GPL.Text, "0")))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 4"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
             Else
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
-                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_Super.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_Super.Text, "0")))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
                               Replace(CStr(CSng(CEmpty(txb_Super.Text, "0"))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 0"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
-                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_95.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_95.Text, "0")))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
                               Replace(CStr(CSng(CEmpty(txb_95.Text, "0"))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 1"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
-                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_98.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_98.Text, "0")))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
                               Replace(CStr(CSng(CEmpty(txb_98.Text, "0"))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 2"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
-                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_Gasoleo.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_Gasoleo.Text, "0")))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
                               Replace(CStr(CSng(CEmpty(txb_Gasoleo.Text, "0"))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 3"
                 ConvQuerieSQLCE.ExecuteNonQuery()
 
                 ConvQuerieSQLCE.CommandText = "UPDATE Aux_Combustivel SET AuxComb_CustoL = " & _
-                              Replace(CStr(Conversoes(4, CSng(CEmpty(txb_GPL.Text, "0")))), DecSep, ".") & _
+                              Replace(CStr(Conversoes(3, CSng(CEmpty(txb_GPL.Text, "0")))), DecSep, ".") & _
                               ", AuxComb_CustoG = " & _
                               Replace(CStr(CSng(CEmpty(txb_GPL.Text, "0"))), DecSep, ".") & _
                               ", upd=1 WHERE AuxComb_Res = 4"
@@ -314,7 +313,7 @@ Public Class F_Config
         Catch querieException As SqlCeException
             MsgBox(querieException.NativeError & " - " & querieException.Message _
             & vbLf & vbLf & querieException.Source, MsgBoxStyle.OKOnly Or MsgBoxStyle.Critical)
-            ' SavInfo returns True only when an update threw; otherwise it keeps the default
+            ' SavInfo returns True when Validar refused or an update threw; otherwise it keeps the default
             ' False, and SavRegTest passes that on so a failed save keeps the form open.
             SavInfo = True
         Catch ex As Exception
@@ -325,6 +324,9 @@ Public Class F_Config
         End Try
 
         VerConfig()
+        ' The boxes and their label follow the unit just saved, so a later save stores them in it.
+        FormIdiomas()
+        CarregarCusto()
         InfoAlt = False
 
         ToolBar1.Buttons(0).Visible = True
