@@ -292,8 +292,9 @@ Partial Public Class F_Config
         'F_Config
         '
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.ClientSize = New System.Drawing.Size(240, 275)
+        Me.ClientSize = New System.Drawing.Size(240, 300)
         Me.Controls.Add(Me.Tabs)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.ToolBar1)
         Me.Menu = Me.MainMenu1
         Me.MinimizeBox = False

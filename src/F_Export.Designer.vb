@@ -90,14 +90,14 @@ Partial Class F_Export
         '
         Me.bt_Next.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.bt_Next.Location = New System.Drawing.Point(165, 243)
-        Me.bt_Next.Size = New System.Drawing.Size(69, 21)
+        Me.bt_Next.Size = New System.Drawing.Size(69, 22)
         Me.bt_Next.Text = "Seguinte >"
         '
         'bt_Prev
         '
         Me.bt_Prev.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.bt_Prev.Location = New System.Drawing.Point(85, 243)
-        Me.bt_Prev.Size = New System.Drawing.Size(69, 21)
+        Me.bt_Prev.Size = New System.Drawing.Size(69, 22)
         Me.bt_Prev.Text = "< Anterior"
         '
         'pnl_Mensagens
@@ -280,7 +280,7 @@ Partial Class F_Export
         '
         Me.bt_Terminar.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.bt_Terminar.Location = New System.Drawing.Point(165, 243)
-        Me.bt_Terminar.Size = New System.Drawing.Size(69, 21)
+        Me.bt_Terminar.Size = New System.Drawing.Size(69, 22)
         Me.bt_Terminar.Text = "Terminar"
         Me.bt_Terminar.Visible = False
         '
@@ -288,7 +288,7 @@ Partial Class F_Export
         '
         Me.bt_Cancelar.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.bt_Cancelar.Location = New System.Drawing.Point(5, 243)
-        Me.bt_Cancelar.Size = New System.Drawing.Size(69, 21)
+        Me.bt_Cancelar.Size = New System.Drawing.Size(69, 22)
         Me.bt_Cancelar.Text = "Cancelar"
         '
         'pnl_Formatos
@@ -309,7 +309,7 @@ Partial Class F_Export
         '
         Me.bt_Fechar.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.bt_Fechar.Location = New System.Drawing.Point(165, 243)
-        Me.bt_Fechar.Size = New System.Drawing.Size(69, 21)
+        Me.bt_Fechar.Size = New System.Drawing.Size(69, 22)
         Me.bt_Fechar.Text = "Fechar"
         Me.bt_Fechar.Visible = False
         '

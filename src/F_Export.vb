@@ -156,7 +156,7 @@ Public Class F_Export
             Case 2
 
                 If chk_Abastecimentos.Checked = False And chk_Desloc.Checked = False _
-                    And chk_Revisoes.Checked = False And chk_Veiculos.Checked = False Then
+                    And chk_Revisoes.Checked = False And chk_Veiculos.Checked = False And chk_Despesas.Checked = False Then
                     MsgBox(LoadResLocal.GetString(M_Principal.AppIdioma & "_SemSelect"), MsgBoxStyle.Information)
                     Exit Sub
                 End If
