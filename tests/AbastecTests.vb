@@ -38,7 +38,7 @@ Public Class AbastecTests
         Assert.Equal("27.6", Abastec.txb_Total.Text.Replace(DecSep, "."))
         BotaoBarra(Abastec.ToolBar1, 9) ' Gravar
 
-        Dim Galoes As Single = Conversoes(3, 40), CustoG As Single = Conversoes(3, 0.69), ValorG As Single = Conversoes(3, 27.6)
+        Dim Galoes As Single = Conversoes(3, 40), CustoG As Single = Conversoes(4, 0.69), ValorG As Single = 27.6
         Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Abastecimentos WHERE del=0 AND ins=1 AND ab_Veiculo=? AND ab_Km=10500 AND ab_Miles=? " &
                                      "AND ab_Litros=40 AND ABS(ab_Galoes-?)<0.001 AND ABS(ab_CustoL-0.69)<0.001 AND ABS(ab_CustoG-?)<0.001 " &
                                      "AND ABS(ab_ValorL-27.6)<0.001 AND ABS(ab_ValorG-?)<0.001",

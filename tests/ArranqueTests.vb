@@ -82,6 +82,7 @@ Public Class ArranqueTests
         ' Um xdg-open de teste regista a página que lhe pedem para abrir
         Dim Pasta As String = Path.Combine(Path.GetTempPath, "km_abrir")
         Directory.CreateDirectory(Pasta)
+        File.Delete(Path.Combine(Pasta, "aberto.txt"))
         File.WriteAllText(Path.Combine(Pasta, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" > """ & Pasta & "/aberto.txt""" & vbLf)
         Diagnostics.Process.Start("chmod", "+x " & Pasta & "/xdg-open").WaitForExit()
         Environment.SetEnvironmentVariable("PATH", Pasta & ":" & Environment.GetEnvironmentVariable("PATH"))

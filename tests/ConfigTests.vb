@@ -29,7 +29,7 @@ Public Class ConfigTests
         Assert.False(App_Km)
         Assert.False(App_Ltr)
         Assert.Equal(1.5!, Preco("AuxComb_CustoL", Aux_Combustivei.c95))
-        Assert.Equal(CDbl(Conversoes(3, 1.5)), CDbl(Preco("AuxComb_CustoG", Aux_Combustivei.c95)), 5)
+        Assert.Equal(CDbl(Conversoes(4, 1.5)), CDbl(Preco("AuxComb_CustoG", Aux_Combustivei.c95)), 5)
     End Sub
 
     <Fact>
@@ -55,7 +55,7 @@ Public Class ConfigTests
         Config.Tabs.SelectedIndex = 1 ' Gravar alterações? Sim
 
         Assert.False(App_Ltr)
-        Assert.Equal("0.21", Config.txb_95.Text.Replace(DecSep, ".")) ' 0,94 por litro / 4,546
+        Assert.Equal("4.27", Config.txb_95.Text.Replace(DecSep, ".")) ' 0,94 por litro x 4,546
         Assert.Equal(Config.LoadResLocal.GetString("en_CustoG"), Config.lbl_PrecoL.Text)
         Config.Close()
     End Sub
