@@ -263,7 +263,7 @@ Partial Public Class F_Sincronizacao
         'F_Sincronizacao
         '
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.ClientSize = New System.Drawing.Size(234, 275)
+        Me.ClientSize = New System.Drawing.Size(234, 300)
         Me.Controls.Add(Me.pnl_Principal)
         Me.Controls.Add(Me.lbl_BD)
         Me.Controls.Add(Me.lbl_Info)
@@ -272,6 +272,7 @@ Partial Public Class F_Sincronizacao
         Me.Controls.Add(Me.bt_Connect)
         Me.Controls.Add(Me.lbl_InfoBD)
         Me.Controls.Add(Me.txb_Servidor)
+        Me.ToolBar.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.ToolBar)
         Me.MaximizeBox = False
         Me.Menu = Me.MainMenu1
