@@ -1,7 +1,8 @@
 -- Schema of the PC application's database Q_KILOMETER_BDSQL, kept by the SQL Server stand-in
 -- (SqlServerStandIn.vb) and created on its first start. Written for this project: the Pocket PC's
 -- tables as M_Principal.Main creates them, in the same SQL CE dialect (App_Config, the device's own
--- settings, stays on the device). One statement per line, ended by ";".
+-- settings, stays on the device), then the default fuel rows that the PC application holds, as
+-- M_Principal.InfoDefaultPC inserts them. One statement per line, ended by ";".
 CREATE TABLE Aux_TipInterv (AuxTI_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), AuxTI_Desc national character varying (100) NOT NULL, Del bit NULL DEFAUlT 0, Ins bit NULL DEFAUlT 0, Upd bit NULL DEFAUlT 0);
 CREATE TABLE Aux_Combustivel (AuxComb_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), AuxComb_CustoL real NOT NULL, AuxComb_CustoG real NOT NULL, AuxComb_Res smallint NULL, Upd bit NULL DEFAUlT 0, Del bit NULL DEFAUlT 0, Ins bit NULL DEFAUlT 0);
 CREATE TABLE Veiculos (ve_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), ve_Marca national character varying (40) NOT NULL, ve_Matricula national character varying (15) NOT NULL, ve_Modelo national character varying (40) NOT NULL, ve_Ano smallint NULL, ve_Mes smallint NULL, ve_Km int NULL DEFAULT 0, ve_Miles int NULL DEFAULT 0, ve_AnoAq smallint NULL DEFAULT 0, ve_MesAq smallint NULL, ve_CustoIni real NULL DEFAULT 0, ve_Combust uniqueidentifier REFERENCES Aux_Combustivel(AuxComb_Cod) NOT NULL, ve_KmIni int NOT NULL, ve_MiIni int NOT NULL, ve_RevKm int NULL, ve_RevMi int NULL, ve_OleoKm int NULL, ve_OleoMi int NULL, ve_Data datetime NULL, Del bit NULL DEFAUlT 0, Ins bit NULL DEFAUlT 0, Upd bit NULL DEFAUlT 0);
@@ -12,3 +13,8 @@ CREATE TABLE Revisoes (re_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Ne
 CREATE TABLE RevTipInterv (rti_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), rti_Revisao uniqueidentifier REFERENCES Revisoes(re_Cod) NOT NULL, rti_Interv uniqueidentifier REFERENCES Aux_TipInterv(AuxTI_Cod), Del bit NULL DEFAUlT 0, upd bit NULL DEFAUlT 0, ins bit NULL DEFAUlT 0);
 CREATE TABLE Publicidade (pub_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), pub_Numero int IDENTITY (1, 1) NOT NULL, pub_Local smallint NULL, pub_Inicio datetime NULL, pub_Fim datetime NULL, pub_Imagem image NULL, pub_FileName national character varying (50) NULL, pub_Tempo int DEFAULT 3000);
 CREATE TABLE Actualizacoes (act_Cod uniqueidentifier ROWGUIDCOL PRIMARY KEY DEFAULT Newid(), act_Data datetime NULL, act_LastPub int NULL DEFAULT 0);
+INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) VALUES ('B6A1D28D-155D-41DB-9FB6-83496F0CBDBA', 0.99, 0.02, 0);
+INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) VALUES ('3A8EE8CF-AD53-424E-92DB-8EF0DE48F972', 0.94, 0.03, 1);
+INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) VALUES ('0A6A1818-3178-4F55-BBCB-0C8CFC6A16CE', 0.99, 0.04, 2);
+INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) VALUES ('440B3620-D04E-40B0-BCF9-AF2DC6420D7D', 0.69, 0.05, 3);
+INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) VALUES ('8C35D4FE-7E67-4B46-95D3-58AAC3F40EA6', 0.2, 0.06, 4);
