@@ -1,10 +1,15 @@
 ' Pinta as linhas pares e ímpares de uma DataGrid com cores diferentes
 Public Class DataGridEvenOddHandler
     Private WithEvents Grid As DataGrid
+    Private WithEvents ColunasTabela As DataColumnCollection
     Private m_EvenTextColor As Color
 
     Public Sub New(ByVal dGrid As DataGrid)
         Grid = dGrid
+        ' Sem janela, a DataGrid do Mono não conta as linhas carregadas enquanto o painel está escondido
+        Dim Janela As IntPtr = Grid.Handle
+        ' A grelha do Pocket PC não ordena pelos cabeçalhos: os ecrãs lêem a linha i da grelha na linha i da sua tabela
+        Grid.AllowSorting = False
         m_EvenTextColor = Grid.ForeColor
     End Sub
 
@@ -40,11 +45,18 @@ Public Class DataGridEvenOddHandler
         AplicarColunas()
     End Sub
 
+    ' Os ecrãs ligam a grelha à tabela antes de a encher: as colunas que chegam depois refazem o estilo
+    Private Sub ColunasTabela_CollectionChanged(ByVal sender As Object, ByVal e As System.ComponentModel.CollectionChangeEventArgs) Handles ColunasTabela.CollectionChanged
+        Grid.TableStyles.Clear()
+        AplicarColunas()
+    End Sub
+
     ' As colunas de texto passam a ser EvenOddColumn, que escolhe a cor do texto pela linha
     Private Sub AplicarColunas()
         Dim Tabela As DataTable = TryCast(Grid.DataSource, DataTable)
         If Tabela Is Nothing AndAlso TypeOf Grid.DataSource Is DataView Then Tabela = CType(Grid.DataSource, DataView).Table
         If Tabela Is Nothing Then Exit Sub
+        ColunasTabela = Tabela.Columns
         Dim Estilo As DataGridTableStyle = Grid.TableStyles(Tabela.TableName)
         If Estilo Is Nothing Then
             Estilo = New DataGridTableStyle
@@ -84,7 +96,9 @@ Public Class DataGridEvenOddHandler
         End Sub
 
         Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer, ByVal backBrush As Brush, ByVal foreBrush As Brush, ByVal alignToRight As Boolean)
-            If rowNum Mod 2 = 0 Then
+            If DataGridTableStyle.DataGrid.IsSelected(rowNum) Then ' a linha escolhida fica com as cores de selecção
+                MyBase.Paint(g, bounds, source, rowNum, backBrush, foreBrush, alignToRight)
+            ElseIf rowNum Mod 2 = 0 Then
                 MyBase.Paint(g, bounds, source, rowNum, New SolidBrush(Dono.EvenRowColor), New SolidBrush(Dono.EvenRowTextColor), alignToRight)
             Else
                 MyBase.Paint(g, bounds, source, rowNum, New SolidBrush(Dono.OddRowColor), foreBrush, alignToRight)

@@ -150,9 +150,6 @@ Public Class F_Abastec
         lbl_Veiculo.Text = ""
 
         dGrid.DataSource = Dt_Grid
-        ' The grid's window is made now, while its panel is hidden: under Mono a DataGrid
-        ' without one does not follow the rows that Fill adds, and UnSelect(RegNum) then fails.
-        Dim hGrid As IntPtr = dGrid.Handle
 
         dGrid.HeaderForeColor = System.Drawing.Color.Black
 

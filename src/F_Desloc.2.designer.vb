@@ -468,7 +468,9 @@ Partial Public Class F_Desloc
         'F_Desloc
         '
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.ClientSize = New System.Drawing.Size(234, 275)
+        Me.ClientSize = New System.Drawing.Size(234, 300)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.Controls.Add(Me.ToolBar1)
         Me.Controls.Add(Me.pic_SearchMode)
         Me.Controls.Add(Me.lbl_Veic)
         Me.Controls.Add(Me.cmb_Veiculo)
@@ -479,7 +481,6 @@ Partial Public Class F_Desloc
         Me.Controls.Add(Me.pnl_Alteravel)
         Me.Controls.Add(Me.pnl_Grelha)
         Me.Controls.Add(Me.bt_Despesas)
-        Me.Controls.Add(Me.ToolBar1)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular)
         Me.Menu = Me.MainMenu1
         Me.MinimizeBox = False

@@ -519,8 +519,8 @@ Partial Public Class F_Desloc
 
 
             Dim DespesasFrm As New F_Despesas
-            ' In grid mode the user may have picked a row by tapping, which moves CurrentRowIndex
-            ' without touching RegNum, so RegNum is taken from the grid first.
+            ' In grid mode the record is the grid's current row, so RegNum is taken from the grid
+            ' first.
             If pnl_Grelha.Visible = True Then _
             RegNum = dGrid.CurrentRowIndex
 

@@ -186,10 +186,11 @@ Partial Public Class F_Desloc
                     ' key is added.
                     Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
                     LocalInterval = Dt_Main.DefaultView.Find(FindStr)
-                    ' When the new row is not found, RegNum keeps its old position; any error in
-                    ' this lookup is ignored.
+                    ' The view's index is mapped back to the row's place in Dt_Main, which is
+                    ' sorted the other way. When the new row is not found, RegNum keeps its old
+                    ' position; any error in this lookup is ignored.
                     If LocalInterval <> -1 Then
-                        RegNum = LocalInterval
+                        RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(LocalInterval).Row)
                     End If
                 End If
             Catch ex As Exception

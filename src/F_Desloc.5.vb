@@ -383,9 +383,10 @@ Partial Public Class F_Desloc
 
         Else
 
-            If strAdp_Main = "" Then
-                strAdp_Main = "SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort
-            End If
+            strAdp_Main = "SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort
+            ' A search left open on the previous vehicle ends here, so a first trip of this one is
+            ' not entered with the search fields locked.
+            If EmPesq Then bt_Cancel_Click(Nothing, Nothing)
 
 
             ShowWaitCursor(True)
@@ -501,8 +502,9 @@ Partial Public Class F_Desloc
                     RegNum = 0
 
 
-                    ' Uses the current Filtro field, so a filter left by an earlier search still
-                    ' applies to the grid.
+                    ' The grid shows all of this vehicle's trips, as Dt_Main does, not a filter left
+                    ' by a search on the previous vehicle.
+                    Filtro = ""
                     CarregarGrid(Filtro)
                     pnl_Alteravel.Enabled = True
 

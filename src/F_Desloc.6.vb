@@ -234,6 +234,7 @@ Partial Public Class F_Desloc
     Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         ' The counter is one-based. Row index 0 of a 5-row table shows "1/5".
         dGrid.Select(dGrid.CurrentCell.RowNumber)
+        If ModoGrid Then RegNum = dGrid.CurrentCell.RowNumber
         lbl_TotalReg.Text = CStr(dGrid.CurrentCell.RowNumber + 1) & "/" & CStr(Dt_Main.Rows.Count)
     End Sub
 

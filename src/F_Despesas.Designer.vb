@@ -185,13 +185,14 @@ Partial Class F_Despesas
         Me.dGrid.Size = New System.Drawing.Size(236, 220)
         Me.dGrid.Text = "Abastecimentos"
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
-        Me.ClientSize = New System.Drawing.Size(234, 298)
+        Me.ClientSize = New System.Drawing.Size(234, 316)
         Me.Controls.Add(Me.lbl_TotalReg)
         Me.Controls.Add(Me.lbl_Deslocacao)
         Me.Controls.Add(Me.pnl_Alteravel)
         Me.Controls.Add(Me.pnl_Grelha)
         Me.Controls.Add(Me.pic_Grelha)
         Me.Controls.Add(Me.pic_Form)
+        Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.ToolBar1)
         Me.MaximizeBox = False
         Me.Menu = Me.MainMenu1

@@ -501,9 +501,10 @@ Public Class F_Despesas
                     ' column order: date first, key second.
                     Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
                     ' Find returns -1 when there is no match. In that case RegNum keeps its old
-                    ' value.
+                    ' value. A match is mapped back to the row's place in Dt_Main, which is sorted
+                    ' the other way.
                     Dim iFind As Integer = Dt_Main.DefaultView.Find(sFind)
-                    If iFind <> -1 Then RegNum = iFind
+                    If iFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(iFind).Row)
                 End If
             Catch ex As System.Exception
                 'Se não for possível efectuar a ordenação mantém-se o registo actual.
@@ -883,6 +884,7 @@ Public Class F_Despesas
         ' The whole row is highlighted, and the counter uses the Dt_Main count, which matches the
         ' grid because both use the same filter.
         dGrid.Select(dGrid.CurrentCell.RowNumber)
+        If ModoGrid Then RegNum = dGrid.CurrentCell.RowNumber
         lbl_TotalReg.Text = dGrid.CurrentCell.RowNumber + 1 & "/" & Dt_Main.Rows.Count
     End Sub
 
