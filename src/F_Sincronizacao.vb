@@ -94,6 +94,7 @@ Public Class F_Sincronizacao
                 End Try
             Finally
                 M_FuncoesGerais.ShowWaitCursor(False)
+                showMSG = True
             End Try
         Else
             BDConnect = False
@@ -118,8 +119,8 @@ Public Class F_Sincronizacao
                     ' bt_Connect_Click reset it to Nothing, so a failed attempt is retried on the
                     ' next action.
                     If IsNothing(RenvotiaDB) Then
-                        ' Suppresses the success box during a silent connect. Nothing in this form
-                        ' sets showMSG back to True, so later Test clicks also stay silent.
+                        ' Suppresses the success box during this silent connect; bt_Connect_Click
+                        ' sets showMSG back to True, so a later Test click reports again.
                         showMSG = False
                         bt_Connect_Click(Nothing, Nothing)
                         ' bt_Connect_Click reports its own errors and sets BDConnect, so a failure

@@ -145,17 +145,21 @@ Public Class SyncTests
     End Sub
 
     <Fact>
-    Public Sub TestarLigacaoRecusaBaseDeDadosDesconhecida()
+    Public Sub LigacaoRecusaBaseDeDadosDesconhecidaEDepoisAvisaQueLigou()
         Dim Ecra As New F_Sincronizacao
         Ecra.Show()
         Ecra.txb_Servidor.Text = "127.0.0.1," & Servidor.Port
         Ecra.txb_BaseDados.Text = "Nao_Existe"
-        IniciarVigia()
-
-        Chamar(Ecra, "bt_Connect_Click", Nothing, Nothing)
-
-        Assert.Contains("4060 - " & Ecra.LoadResLocal.GetString("en_ErroBD"), Mensagens(0))
+        ' Enviar liga sem mostrar o êxito; a base de dados desconhecida é recusada
+        Responder(MsgBoxResult.Yes, MsgBoxResult.Yes)
+        Chamar(Ecra, "pic_Enviar_Click", Nothing, Nothing)
+        Assert.Contains("4060 - " & Ecra.LoadResLocal.GetString("en_ErroBD"), Mensagens(2))
         Assert.Null(RenvotiaDB)
+
+        ' Com o nome corrigido, o teste da ligação volta a dizer que ligou
+        Ecra.txb_BaseDados.Text = SqlServerStandIn.DefaultDatabase
+        Chamar(Ecra, "bt_Connect_Click", Nothing, Nothing)
+        Assert.Equal(Ecra.LoadResLocal.GetString("en_LigacaoOk"), Mensagens(3))
         Ecra.Close()
     End Sub
 
