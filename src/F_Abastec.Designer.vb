@@ -381,7 +381,7 @@ Partial Class F_Abastec
         '
         'F_Abastec
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 300)
         Me.Controls.Add(Me.pic_SearchMode)
         Me.Controls.Add(Me.cmb_Veiculo)

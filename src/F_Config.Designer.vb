@@ -291,7 +291,7 @@ Partial Public Class F_Config
         '
         'F_Config
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(240, 300)
         Me.Controls.Add(Me.Tabs)
         Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom

@@ -467,7 +467,7 @@ Partial Public Class F_Desloc
         '
         'F_Desloc
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 300)
         Me.ToolBar1.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.Controls.Add(Me.ToolBar1)

@@ -184,7 +184,7 @@ Partial Class F_Despesas
         Me.dGrid.Location = New System.Drawing.Point(2, 2)
         Me.dGrid.Size = New System.Drawing.Size(236, 220)
         Me.dGrid.Text = "Abastecimentos"
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 316)
         Me.Controls.Add(Me.lbl_TotalReg)
         Me.Controls.Add(Me.lbl_Deslocacao)

@@ -324,7 +324,7 @@ Partial Class F_Estatistica
         '
         'F_Estatistica
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 298)
         Me.Controls.Add(Me.Label2)
         Me.Controls.Add(Me.Label1)

@@ -180,12 +180,14 @@ Partial Class F_Export
         '
         'cmb_Quant
         '
+        Me.cmb_Quant.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmb_Quant.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         Me.cmb_Quant.Location = New System.Drawing.Point(45, 164)
         Me.cmb_Quant.Size = New System.Drawing.Size(45, 23)
         '
         'cmb_Odometro
         '
+        Me.cmb_Odometro.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmb_Odometro.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         Me.cmb_Odometro.Location = New System.Drawing.Point(101, 164)
         Me.cmb_Odometro.Size = New System.Drawing.Size(47, 23)
@@ -224,12 +226,14 @@ Partial Class F_Export
         '
         'cmb_Limitador
         '
+        Me.cmb_Limitador.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmb_Limitador.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         Me.cmb_Limitador.Location = New System.Drawing.Point(45, 122)
         Me.cmb_Limitador.Size = New System.Drawing.Size(86, 23)
         '
         'cmb_Separador
         '
+        Me.cmb_Separador.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmb_Separador.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         Me.cmb_Separador.Location = New System.Drawing.Point(45, 75)
         Me.cmb_Separador.Size = New System.Drawing.Size(86, 23)
@@ -243,6 +247,7 @@ Partial Class F_Export
         '
         'cmb_Formato
         '
+        Me.cmb_Formato.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
         Me.cmb_Formato.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Regular)
         Me.cmb_Formato.Location = New System.Drawing.Point(45, 28)
         Me.cmb_Formato.Size = New System.Drawing.Size(86, 23)
@@ -315,7 +320,7 @@ Partial Class F_Export
         '
         'F_Export
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 298)
         Me.ControlBox = False
         Me.Controls.Add(Me.PictureBox1)

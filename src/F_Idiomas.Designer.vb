@@ -151,7 +151,7 @@
         '
         'F_Idiomas
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(240, 275)
         Me.Controls.Add(Me.Label16)
         Me.Controls.Add(Me.Label15)

@@ -250,7 +250,7 @@ Partial Class F_Revisoes
         '
         'F_Revisoes
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 298)
         Me.Controls.Add(Me.lbl_Veic)
         Me.Controls.Add(Me.cmb_Veiculo)

@@ -262,7 +262,7 @@ Partial Public Class F_Sincronizacao
         '
         'F_Sincronizacao
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 300)
         Me.Controls.Add(Me.pnl_Principal)
         Me.Controls.Add(Me.lbl_BD)

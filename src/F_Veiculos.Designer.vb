@@ -458,7 +458,7 @@ Partial Class F_Veiculos
         '
         'F_Veiculos
         '
-        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.ClientSize = New System.Drawing.Size(234, 302)
         Me.Controls.Add(Me.lbl_TotalReg)
         Me.Controls.Add(Me.lbl_Veiculo)

@@ -1,3 +1,6 @@
+' Stand-in for the date picker of RenvotiaCF_Objs, a control library outside this program.
+' Written for this project over the desktop's DateTimePicker: the long format shows day,
+' month and year, which fit the screens' narrow boxes (the desktop's long date starts with the weekday).
 Namespace Global.RenvotiaCF_Objs.Renvotia_DTPicker
 
     Public Enum DateTimePickerFormat
@@ -6,7 +9,6 @@ Namespace Global.RenvotiaCF_Objs.Renvotia_DTPicker
         custom = 8
     End Enum
 
-    ' Selector de datas dos ecrãs (Value, ValueChanged, Location, Size, Format)
     Public Class Q_DateTimePicker
         Inherits System.Windows.Forms.DateTimePicker
 
@@ -16,6 +18,7 @@ Namespace Global.RenvotiaCF_Objs.Renvotia_DTPicker
             End Get
             Set(ByVal Value As DateTimePickerFormat)
                 If Value = DateTimePickerFormat.custom Then MyBase.CustomFormat = "dd/MM/yyyy"
+                If Value = DateTimePickerFormat.Long Then MyBase.CustomFormat = "dd MMM yyyy" : Value = DateTimePickerFormat.custom
                 MyBase.Format = CType(Value, System.Windows.Forms.DateTimePickerFormat)
             End Set
         End Property
