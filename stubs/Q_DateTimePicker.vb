@@ -18,7 +18,7 @@ Namespace Global.RenvotiaCF_Objs.Renvotia_DTPicker
             End Get
             Set(ByVal Value As DateTimePickerFormat)
                 If Value = DateTimePickerFormat.custom Then MyBase.CustomFormat = "dd/MM/yyyy"
-                If Value = DateTimePickerFormat.Long Then MyBase.CustomFormat = "dd MMM yyyy" : Value = DateTimePickerFormat.custom
+                If Value = DateTimePickerFormat.Long Then MyBase.CustomFormat = "dd/MM/yy" : Value = DateTimePickerFormat.custom
                 MyBase.Format = CType(Value, System.Windows.Forms.DateTimePickerFormat)
             End Set
         End Property
