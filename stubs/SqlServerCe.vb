@@ -210,10 +210,6 @@ Namespace System.Data.SqlServerCe
             Return DirectCast(BeginDbTransaction(IsolationLevel.ReadCommitted), SqlCeTransaction)
         End Function
 
-        Public Shadows Function BeginTransaction(ByVal isolationLevel As IsolationLevel) As SqlCeTransaction
-            Return DirectCast(BeginDbTransaction(isolationLevel), SqlCeTransaction)
-        End Function
-
         Protected Overrides Function BeginDbTransaction(ByVal isolationLevel As IsolationLevel) As DbTransaction
             If m_State <> ConnectionState.Open Then Throw New InvalidOperationException("The connection is not open.")
             If CurrentTransaction IsNot Nothing Then

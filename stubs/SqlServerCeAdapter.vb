@@ -21,10 +21,6 @@ Namespace System.Data.SqlServerCe
             Me.SelectCommand = New SqlCeCommand(selectCommandText, selectConnection)
         End Sub
 
-        Public Sub New(ByVal selectCommandText As String, ByVal selectConnectionString As String)
-            Me.SelectCommand = New SqlCeCommand(selectCommandText, New SqlCeConnection(selectConnectionString))
-        End Sub
-
         Public Shadows Property SelectCommand As SqlCeCommand
             Get
                 Return DirectCast(MyBase.SelectCommand, SqlCeCommand)
@@ -43,15 +39,6 @@ Namespace System.Data.SqlServerCe
             End Set
         End Property
 
-        Public Shadows Property UpdateCommand As SqlCeCommand
-            Get
-                Return DirectCast(MyBase.UpdateCommand, SqlCeCommand)
-            End Get
-            Set(ByVal value As SqlCeCommand)
-                MyBase.UpdateCommand = value
-            End Set
-        End Property
-
         Public Shadows Property DeleteCommand As SqlCeCommand
             Get
                 Return DirectCast(MyBase.DeleteCommand, SqlCeCommand)
@@ -66,7 +53,6 @@ Namespace System.Data.SqlServerCe
             If value.Command Is Nothing AndAlso Builder IsNot Nothing Then
                 Select Case value.StatementType
                     Case StatementType.Insert : value.Command = Builder.GetInsertCommand()
-                    Case StatementType.Update : value.Command = Builder.GetUpdateCommand()
                     Case StatementType.Delete : value.Command = Builder.GetDeleteCommand()
                 End Select
                 If value.Command IsNot Nothing Then
@@ -85,13 +71,13 @@ Namespace System.Data.SqlServerCe
         End Sub
     End Class
 
-    ''' <summary>Makes INSERT, UPDATE and DELETE commands for the adapter's SELECT on one table, in SQL CE's
+    ''' <summary>Makes INSERT and DELETE commands for the adapter's SELECT on one table, in SQL CE's
     ''' form: INSERT INTO T (c1, c2) VALUES (?, ?), leaving out ROWGUIDCOL and IDENTITY columns.</summary>
     Public Class SqlCeCommandBuilder
         Inherits ComponentModel.Component
 
         Private m_Adapter As SqlCeDataAdapter
-        Private m_Insert, m_Update, m_Delete As SqlCeCommand
+        Private m_Insert, m_Delete As SqlCeCommand
 
         Public Sub New()
         End Sub
@@ -114,18 +100,12 @@ Namespace System.Data.SqlServerCe
 
         Public Sub RefreshSchema()
             m_Insert = Nothing
-            m_Update = Nothing
             m_Delete = Nothing
         End Sub
 
         Public Function GetInsertCommand() As SqlCeCommand
             If m_Insert Is Nothing Then m_Insert = Build(StatementType.Insert)
             Return m_Insert
-        End Function
-
-        Public Function GetUpdateCommand() As SqlCeCommand
-            If m_Update Is Nothing Then m_Update = Build(StatementType.Update)
-            Return m_Update
         End Function
 
         Public Function GetDeleteCommand() As SqlCeCommand
@@ -162,18 +142,6 @@ Namespace System.Data.SqlServerCe
                     For Each c As SqlCeTranslator.SourceColumn In info.Columns
                         If Not c.IsRowGuid AndAlso Not c.IsIdentity Then AddParam(cmd, n, c, DataRowVersion.Current)
                     Next
-                Case StatementType.Update
-                    Dim keys As List(Of SqlCeTranslator.SourceColumn) = KeysOf(info, "UpdateCommand")
-                    sb.Append("UPDATE ").Append(info.Table).Append(" SET ")
-                    Dim first As Boolean = True
-                    For Each c As SqlCeTranslator.SourceColumn In info.Columns
-                        If c.IsRowGuid OrElse c.IsIdentity OrElse c.IsKey Then Continue For
-                        If Not first Then sb.Append(", ")
-                        first = False
-                        sb.Append(c.Name).Append(" = ?")
-                        AddParam(cmd, n, c, DataRowVersion.Current)
-                    Next
-                    AppendWhere(sb, cmd, n, keys)
                 Case StatementType.Delete
                     Dim keys As List(Of SqlCeTranslator.SourceColumn) = KeysOf(info, "DeleteCommand")
                     sb.Append("DELETE FROM ").Append(info.Table)

@@ -43,11 +43,11 @@ Namespace KilometerStubs
 
         ''' <summary>Starts a server on a background thread (port 0: any free port, see Port). Creates
         ''' Q_KILOMETER_BDSQL from PcSchema.sql when its file does not exist.</summary>
-        Public Shared Function Start(ByVal port As Integer, ByVal folder As String, Optional ByVal schemaFile As String = Nothing) As SqlServerStandIn
+        Public Shared Function Start(ByVal port As Integer, ByVal folder As String) As SqlServerStandIn
             Dim srv As New SqlServerStandIn
             srv.m_Folder = Path.GetFullPath(folder)
             Directory.CreateDirectory(srv.m_Folder)
-            If Not srv.DatabaseExists(DefaultDatabase) Then srv.CreateDatabase(DefaultDatabase, If(schemaFile, FindSchemaFile()))
+            If Not srv.DatabaseExists(DefaultDatabase) Then srv.CreateDatabase(DefaultDatabase, FindSchemaFile())
             srv.m_Listener = New TcpListener(IPAddress.Loopback, port)
             srv.m_Listener.Server.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReuseAddress, True)
             srv.m_Listener.Start()
@@ -70,11 +70,6 @@ Namespace KilometerStubs
                 Return m_Folder
             End Get
         End Property
-
-        ''' <summary>A connection string in the form F_Sincronizacao builds (server "127.0.0.1,port").</summary>
-        Public Function ConnectionString(Optional ByVal database As String = DefaultDatabase) As String
-            Return "data source=127.0.0.1," & m_Port & "; user id= sa; password= x; initial catalog=" & database & "; persist security info=True;packet size=4096; Connect Timeout = 30;"
-        End Function
 
         ''' <summary>Stops listening, closes every client connection and waits (at most 5 s) for their
         ''' threads to release the database files. In-process clients lose their pooled connections to
@@ -196,10 +191,9 @@ Namespace KilometerStubs
             End SyncLock
         End Function
 
-        ''' <summary>Splits a batch on ; and GO lines (outside quotes, brackets and comments).</summary>
+        ''' <summary>Splits a batch on ; (outside quotes, brackets and comments).</summary>
         Public Shared Function SplitStatements(ByVal sql As String) As List(Of String)
             Dim list As New List(Of String)
-            sql = Regex.Replace(sql, "^[ \t]*GO[ \t]*\r?$", ";", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
             Dim sb As New StringBuilder
             Dim i As Integer = 0
             Do While i < sql.Length
@@ -219,10 +213,6 @@ Namespace KilometerStubs
                 ElseIf c = "-"c AndAlso i + 1 < sql.Length AndAlso sql(i + 1) = "-"c Then
                     Dim j As Integer = sql.IndexOf(ChrW(10), i)
                     i = If(j < 0, sql.Length, j)
-                ElseIf c = "/"c AndAlso i + 1 < sql.Length AndAlso sql(i + 1) = "*"c Then
-                    Dim j As Integer = sql.IndexOf("*/", i + 2, StringComparison.Ordinal)
-                    i = If(j < 0, sql.Length, j + 2)
-                    sb.Append(" "c)
                 ElseIf c = ";"c Then
                     If sb.ToString.Trim <> "" Then list.Add(sb.ToString.Trim)
                     sb.Length = 0
@@ -348,7 +338,7 @@ Namespace KilometerStubs
         End Sub
     End Class
 
-    ''' <summary>One client connection: PRELOGIN, LOGIN7, then SQL batches, RPCs, TM requests, attentions.</summary>
+    ''' <summary>One client connection: PRELOGIN, LOGIN7, then SQL batches, RPCs, attentions.</summary>
     Friend Class TdsSession
         Private Shared s_NextSpid As Integer = 51
         ' SQL_Latin1_General_CP1_CI_AS: LCID 0x0409, case/accent/kana/width flags, sort id 52.
@@ -362,13 +352,9 @@ Namespace KilometerStubs
         Private ReadOnly m_Spid As Integer
         Private m_PacketSize As Integer = 4096
         Private m_TdsVersion As UInteger = &H74000004UI
-        Private m_Db As String, m_LoginDb As String, m_User As String = ""
+        Private m_Db As String, m_User As String = ""
         Private m_Conn As SqlCeConnection
-        Private m_Tr As SqlCeTransaction
-        Private m_TranId As Long
         Private m_Status As Integer
-        Private ReadOnly m_Prepared As New Dictionary(Of Integer, String)
-        Private m_NextHandle As Integer
 
         Public Sub New(ByVal server As SqlServerStandIn, ByVal client As TcpClient)
             m_Server = server
@@ -402,7 +388,6 @@ Namespace KilometerStubs
                             End If
                         Case &H1 : Batch(New TdsReader(msg), w)
                         Case &H3 : Rpc(New TdsReader(msg), w)
-                        Case &HE : TransactionRequest(New TdsReader(msg), w)
                         Case &H6 : Done(w, &HFD, DoneAttn, 0, 0)
                         Case Else
                             SendError(w, New TdsError(40000, "Unsupported TDS request type " & type & "."))
@@ -416,10 +401,6 @@ Namespace KilometerStubs
             Catch ex As Exception
                 Console.Error.WriteLine("SQL Server stand-in: " & ex.ToString)
             Finally
-                Try
-                    If m_Tr IsNot Nothing Then m_Tr.Rollback()
-                Catch
-                End Try
                 If m_Conn IsNot Nothing Then m_Conn.Close()
                 Abort()
                 m_Server.Ended(Me)
@@ -495,7 +476,7 @@ Namespace KilometerStubs
                 Done(w, &HFD, DoneError, 0, 0)
                 Return False
             End If
-            m_Db = db : m_LoginDb = db
+            m_Db = db
             If pkt >= 512 AndAlso pkt <= 32767 Then m_PacketSize = pkt
             EnvChange(w, 1, m_Db, "master")
             Dim col As New TdsWriter
@@ -513,21 +494,8 @@ Namespace KilometerStubs
             Return True
         End Function
 
-        ''' <summary>A pooled connection reused by the client: back to the login's database, no transaction.</summary>
+        ''' <summary>A pooled connection reused by the client.</summary>
         Private Sub ResetSession(ByVal w As TdsWriter)
-            If m_Tr IsNot Nothing Then
-                Try
-                    m_Tr.Rollback()
-                Catch
-                End Try
-                m_Tr = Nothing
-            End If
-            If m_Conn IsNot Nothing AndAlso Not String.Equals(m_Db, m_LoginDb, StringComparison.OrdinalIgnoreCase) Then
-                Try
-                    UseDatabase(m_LoginDb, New TdsWriter)
-                Catch
-                End Try
-            End If
             Dim env As New TdsWriter
             env.B(18) : env.B(0) : env.B(0)
             w.Token(&HE3, env)
@@ -537,17 +505,6 @@ Namespace KilometerStubs
             Dim e As New TdsWriter
             e.B(type) : e.BVarChar(newValue) : e.BVarChar(oldValue)
             w.Token(&HE3, e)
-        End Sub
-
-        Private Sub UseDatabase(ByVal name As String, ByVal w As TdsWriter)
-            name = name.Trim.Trim("["c, "]"c)
-            If m_Tr IsNot Nothing Then Throw New TdsError(226, "USE statement not allowed within multi-statement transaction.")
-            Dim cn As SqlCeConnection = m_Server.OpenDatabase(name)
-            If cn Is Nothing Then Throw New TdsError(911, "Database '" & name & "' does not exist. Make sure that the name is entered correctly.")
-            If m_Conn IsNot Nothing Then m_Conn.Close()
-            m_Conn = cn
-            EnvChange(w, 1, name, m_Db)
-            m_Db = name
         End Sub
 #End Region
 
@@ -563,33 +520,10 @@ Namespace KilometerStubs
             w.Token(&HAA, e)
         End Sub
 
-        ''' <summary>Turns an engine exception into an SQL Server error number and message.</summary>
+        ''' <summary>Turns an engine exception into an SQL Server error message.</summary>
         Private Shared Function ToTdsError(ByVal ex As Exception) As TdsError
             If TypeOf ex Is TdsError Then Return DirectCast(ex, TdsError)
-            Dim msg As String = ex.Message, native As Integer = 0
-            If TypeOf ex Is SqlCeException Then native = DirectCast(ex, SqlCeException).NativeError
-            Dim m As String = msg.ToLowerInvariant()
-            Dim num As Integer
-            If m.Contains("unique constraint") OrElse m.Contains("duplicate value") OrElse native = 25016 Then
-                num = 2627
-            ElseIf m.Contains("foreign key") OrElse native = 25025 OrElse native = 25026 Then
-                num = 547
-            ElseIf m.Contains("not null constraint") OrElse m.Contains("cannot be null") OrElse m.Contains("null value") Then
-                num = 515
-            ElseIf m.Contains("no such table") OrElse m.Contains("table does not exist") OrElse m.Contains("table name is not valid") Then
-                num = 208
-            ElseIf m.Contains("no such column") OrElse m.Contains("column name is not valid") Then
-                num = 207
-            ElseIf m.Contains("syntax error") OrElse m.Contains("error parsing") OrElse native = 25501 Then
-                num = 102
-            ElseIf m.Contains("already exists") Then
-                num = 2714
-            ElseIf native > 0 Then
-                num = native
-            Else
-                num = 50000
-            End If
-            Return New TdsError(num, msg)
+            Return New TdsError(50000, ex.Message)
         End Function
 #End Region
 
@@ -601,11 +535,10 @@ Namespace KilometerStubs
             If ok Then Done(w, &HFD, 0, 0, 0)
         End Sub
 
-        ''' <summary>RPC: sp_executesql, and sp_prepexec / sp_prepare / sp_execute / sp_unprepare (what
-        ''' SqlCommand.Prepare makes), by id or by name; several calls may follow one another.</summary>
+        ''' <summary>RPC: sp_executesql, by id or by name; several calls may follow one another.</summary>
         Private Sub Rpc(ByVal r As TdsReader, ByVal w As TdsWriter)
             r.SkipAllHeaders()
-            Dim procIds As String() = {"", "", "", "", "", "", "", "", "", "", "sp_executesql", "sp_prepare", "sp_execute", "sp_prepexec", "", "sp_unprepare"}
+            Dim procIds As String() = {"", "", "", "", "", "", "", "", "", "", "sp_executesql"}
             Do
                 Dim nameLen As Integer = r.U16()
                 Dim proc As String
@@ -630,27 +563,18 @@ Namespace KilometerStubs
                 End Try
                 Dim more As Boolean = Not r.AtEnd AndAlso err Is Nothing
                 Dim ok As Boolean = False
-                Dim stmt As String = Nothing, first As Integer = 0, handle As Integer = 0
+                Dim stmt As String = Nothing, first As Integer = 0
                 Try
                     If err IsNot Nothing Then Throw err
                     Select Case proc
                         Case "sp_executesql" : stmt = ArgText(values, 0) : first = 2
-                        Case "sp_prepexec", "sp_prepare"
-                            stmt = ArgText(values, 2) : first = 3
-                            m_NextHandle += 1 : handle = m_NextHandle
-                            m_Prepared(handle) = stmt
-                            If proc = "sp_prepare" Then stmt = Nothing
-                        Case "sp_execute"
-                            If values.Count = 0 OrElse Not m_Prepared.ContainsKey(CInt(values(0))) Then Throw New TdsError(8179, "Could not find prepared statement with handle " & If(values.Count > 0, values(0).ToString, "") & ".")
-                            stmt = m_Prepared(CInt(values(0))) : first = 1
-                        Case "sp_unprepare" : If values.Count > 0 AndAlso TypeOf values(0) Is Integer Then m_Prepared.Remove(CInt(values(0)))
                         Case Else : Throw New TdsError(2812, "Could not find stored procedure '" & proc & "'.")
                     End Select
                     ok = True
                 Catch ex As TdsError
                     SendError(w, ex)
                 End Try
-                If ok AndAlso stmt IsNot Nothing Then
+                If ok Then
                     Dim pars As New List(Of SqlCeParameter)
                     For i As Integer = first To values.Count - 1
                         pars.Add(New SqlCeParameter(names(i), values(i)))
@@ -658,11 +582,6 @@ Namespace KilometerStubs
                     ok = RunStatements(stmt, pars, w, &HFF, False)
                 End If
                 If err Is Nothing Then w.B(&H79) : w.I32(If(ok, 0, -6))
-                If handle <> 0 Then
-                    ' RETURNVALUE of the @handle OUTPUT parameter (ordinal 0, int)
-                    w.B(&HAC) : w.U16(0) : w.BVarChar(names(0)) : w.B(1) : w.I32(0) : w.U16(1)
-                    w.B(&H26) : w.B(4) : w.B(4) : w.I32(handle)
-                End If
                 Done(w, &HFE, If(ok, 0, DoneError) Or If(more, DoneMore, 0), 0, 0)
                 If Not more Then Exit Do
                 r.B() ' batch separator
@@ -673,52 +592,6 @@ Namespace KilometerStubs
             If values.Count <= i OrElse Not TypeOf values(i) Is String Then Throw New TdsError(214, "Procedure expects parameter '@statement' of type 'ntext/nchar/nvarchar'.")
             Return CStr(values(i))
         End Function
-
-        ''' <summary>TM request: begin, commit, rollback of a local transaction.</summary>
-        Private Sub TransactionRequest(ByVal r As TdsReader, ByVal w As TdsWriter)
-            r.SkipAllHeaders()
-            Dim req As Integer = r.U16()
-            Try
-                Select Case req
-                    Case 5 : BeginTran(w)
-                    Case 7, 8
-                        ' The name's length byte counts bytes (as SqlClient writes it); savepoints are not kept.
-                        Dim nameBytes As Integer = If(r.AtEnd, 0, r.B())
-                        If nameBytes > 0 Then Throw New TdsError(6401, "Cannot roll back " & Encoding.Unicode.GetString(r.Bytes(nameBytes)) & ". Savepoints are not supported by this server.")
-                        Dim flags As Integer = If(r.AtEnd, 0, r.B())
-                        EndTran(w, req = 7)
-                        If (flags And 1) <> 0 Then BeginTran(w)
-                    Case Else
-                        Throw New TdsError(40001, "Transaction request " & req & " is not supported by this server.")
-                End Select
-                Done(w, &HFD, 0, 0, 0)
-            Catch ex As Exception
-                SendError(w, ToTdsError(ex))
-                Done(w, &HFD, DoneError, 0, 0)
-            End Try
-        End Sub
-
-        Private Sub BeginTran(ByVal w As TdsWriter)
-            If m_Tr IsNot Nothing Then Throw New TdsError(3902, "This server does not support nested transactions.")
-            m_Tr = m_Conn.BeginTransaction()
-            m_TranId = Interlocked.Increment(s_NextSpid) * 1000L + m_Spid
-            Dim e As New TdsWriter
-            e.B(8) : e.B(8) : e.I64(m_TranId) : e.B(0)
-            w.Token(&HE3, e)
-        End Sub
-
-        Private Sub EndTran(ByVal w As TdsWriter, ByVal commit As Boolean)
-            If m_Tr Is Nothing Then
-                If commit Then Throw New TdsError(3902, "The COMMIT TRANSACTION request has no corresponding BEGIN TRANSACTION.")
-                Throw New TdsError(3903, "The ROLLBACK TRANSACTION request has no corresponding BEGIN TRANSACTION.")
-            End If
-            Dim tr As SqlCeTransaction = m_Tr
-            m_Tr = Nothing
-            Dim e As New TdsWriter
-            e.B(If(commit, 9, 10)) : e.B(0) : e.B(8) : e.I64(m_TranId)
-            w.Token(&HE3, e)
-            If commit Then tr.Commit() Else tr.Rollback()
-        End Sub
 
         ''' <summary>Runs each statement of a text; result sets as COLMETADATA/ROW/DONE. Returns False after
         ''' an error (sent, with a final DONE when it is a batch); the caller then sends the final DONE.</summary>
@@ -740,31 +613,9 @@ Namespace KilometerStubs
         End Function
 
         Private Sub RunOne(ByVal stmt As String, ByVal pars As List(Of SqlCeParameter), ByVal w As TdsWriter, ByVal doneToken As Integer)
-            Dim m As Match = Regex.Match(stmt, "^USE\s+(\[[^\]]+\]|\S+)$", RegexOptions.IgnoreCase)
-            If m.Success Then
-                UseDatabase(m.Groups(1).Value, w)
-                Done(w, doneToken, DoneMore, 0, 0)
-                Return
-            End If
-            If Regex.IsMatch(stmt, "^BEGIN\s+TRAN(SACTION)?(\s+\w+)?$", RegexOptions.IgnoreCase) Then
-                BeginTran(w)
-                Done(w, doneToken, DoneMore, 0, 0)
-                Return
-            End If
-            m = Regex.Match(stmt, "^(COMMIT|ROLLBACK)(\s+(TRAN|TRANSACTION|WORK))?(\s+\w+)?$", RegexOptions.IgnoreCase)
-            If m.Success Then
-                EndTran(w, m.Groups(1).Value.ToUpperInvariant = "COMMIT")
-                Done(w, doneToken, DoneMore, 0, 0)
-                Return
-            End If
-            If Regex.IsMatch(stmt, "^SET\s+", RegexOptions.IgnoreCase) Then
-                Done(w, doneToken, DoneMore, 0, 0)
-                Return
-            End If
             If m_Conn Is Nothing Then Throw New TdsError(4060, "No database is open.")
             Dim keyword As String = Regex.Match(stmt, "^[\s(]*(\w+)").Groups(1).Value.ToUpperInvariant()
             Using cmd As New SqlCeCommand(stmt, m_Conn)
-                If m_Tr IsNot Nothing Then cmd.Transaction = m_Tr
                 Dim used As New List(Of SqlCeParameter)
                 For Each p As SqlCeParameter In pars
                     If Regex.IsMatch(stmt, Regex.Escape(p.ParameterName) & "(?![\w@#$])", RegexOptions.IgnoreCase) Then used.Add(p)
@@ -1003,9 +854,7 @@ Namespace KilometerStubs
                 Case &H3E : Return BitConverter.ToDouble(r.Bytes(8), 0)            ' FLT8
                 Case &H3D : Return ReadDateTime(r, 8)                              ' DATETIME
                 Case &H3A : Return ReadDateTime(r, 4)                              ' DATETIM4
-                Case &H3C : Return ReadMoney(r, 8)
-                Case &H7A : Return ReadMoney(r, 4)
-                Case &H24, &H26, &H68, &H6D, &H6E, &H6F                             ' GUID, INTN, BITN, FLTN, MONEYN, DATETIMN
+                Case &H24, &H26, &H68, &H6D, &H6F                                  ' GUID, INTN, BITN, FLTN, DATETIMN
                     r.B() ' max length
                     Dim len As Integer = r.B()
                     If len = 0 Then Return DBNull.Value
@@ -1013,7 +862,6 @@ Namespace KilometerStubs
                         Case &H24 : Return New Guid(r.Bytes(len))
                         Case &H68 : Return r.B() <> 0
                         Case &H6D : Return If(len = 4, CObj(BitConverter.ToSingle(r.Bytes(4), 0)), CObj(BitConverter.ToDouble(r.Bytes(8), 0)))
-                        Case &H6E : Return ReadMoney(r, len)
                         Case &H6F : Return ReadDateTime(r, len)
                         Case Else
                             Dim b As Byte() = r.Bytes(len)
@@ -1024,37 +872,9 @@ Namespace KilometerStubs
                                 Case Else : Return BitConverter.ToInt64(b, 0)
                             End Select
                     End Select
-                Case &H6A, &H6C                                                    ' DECIMALN, NUMERICN
-                    r.B() : r.B()
-                    Dim scale As Integer = r.B(), len As Integer = r.B()
-                    If len = 0 Then Return DBNull.Value
-                    Dim positive As Boolean = r.B() = 1
-                    Dim mag As Byte() = r.Bytes(len - 1)
-                    Dim value As Decimal = 0D
-                    For i As Integer = mag.Length - 1 To 0 Step -1
-                        value = value * 256D + mag(i)
-                    Next
-                    value = value / CDec(Math.Pow(10, scale))
-                    Return If(positive, value, -value)
-                Case &H28                                                          ' DATEN
-                    Dim len As Integer = r.B()
-                    If len = 0 Then Return DBNull.Value
-                    Return New Date(1, 1, 1).AddDays(ReadUInt(r, 3))
-                Case &H29, &H2A, &H2B                                              ' TIMEN, DATETIME2N, DATETIMEOFFSETN
-                    Dim scale As Integer = r.B(), len As Integer = r.B()
-                    If len = 0 Then Return DBNull.Value
-                    Dim tlen As Integer = If(scale <= 2, 3, If(scale <= 4, 4, 5))
-                    Dim time As Long = ReadUInt(r, tlen) * CLng(Math.Pow(10, 7 - scale))
-                    If t = &H29 Then Return New TimeSpan(time)
-                    Dim d As Date = New Date(1, 1, 1).AddDays(ReadUInt(r, 3)).AddTicks(time)
-                    If t = &H2B Then
-                        Dim offset As Integer = BitConverter.ToInt16(r.Bytes(2), 0)
-                        Return New DateTimeOffset(d.AddMinutes(offset), TimeSpan.FromMinutes(offset))
-                    End If
-                    Return d
-                Case &HA5, &HAD, &HA7, &HAF, &HE7, &HEF                             ' (N)(VAR)CHAR, (VAR)BINARY
+                Case &HE7                                                          ' NVARCHAR
                     Dim max As Integer = r.U16()
-                    If t = &HA7 OrElse t = &HAF OrElse t = &HE7 OrElse t = &HEF Then r.Bytes(5) ' collation
+                    r.Bytes(5) ' collation
                     Dim data As Byte()
                     If max = &HFFFF Then
                         data = ReadPlp(r)
@@ -1063,21 +883,9 @@ Namespace KilometerStubs
                         data = If(len = &HFFFF, Nothing, r.Bytes(len))
                     End If
                     If data Is Nothing Then Return DBNull.Value
-                    Return BytesTo(t, data)
-                Case &H22, &H23, &H63                                              ' IMAGE, TEXT, NTEXT
-                    r.I32()
-                    If t <> &H22 Then r.Bytes(5)
-                    Dim len As Integer = r.I32()
-                    If len = -1 Then Return DBNull.Value
-                    Return BytesTo(If(t = &H22, &HA5, If(t = &H23, &HA7, &HE7)), r.Bytes(len))
+                    Return Encoding.Unicode.GetString(data)
             End Select
             Throw New TdsError(8016, "The parameter's TDS type 0x" & t.ToString("X2") & " is not supported by this server.")
-        End Function
-
-        Private Shared Function BytesTo(ByVal t As Integer, ByVal data As Byte()) As Object
-            If t = &HE7 OrElse t = &HEF Then Return Encoding.Unicode.GetString(data)
-            If t = &HA7 OrElse t = &HAF Then Return Encoding.GetEncoding(1252).GetString(data)
-            Return data
         End Function
 
         Private Shared Function ReadPlp(ByVal r As TdsReader) As Byte()
@@ -1092,14 +900,6 @@ Namespace KilometerStubs
             Return ms.ToArray()
         End Function
 
-        Private Shared Function ReadUInt(ByVal r As TdsReader, ByVal n As Integer) As Long
-            Dim b As Byte() = r.Bytes(n), v As Long = 0
-            For i As Integer = n - 1 To 0 Step -1
-                v = (v << 8) Or b(i)
-            Next
-            Return v
-        End Function
-
         Private Shared Function ReadDateTime(ByVal r As TdsReader, ByVal len As Integer) As Date
             If len = 4 Then
                 Dim days As Integer = r.U16(), mins As Integer = r.U16()
@@ -1108,12 +908,6 @@ Namespace KilometerStubs
             Dim d As Integer = r.I32()
             Dim ticks As UInteger = r.U32()
             Return New Date(1900, 1, 1).AddDays(d).AddMilliseconds(Math.Floor(ticks / 0.3 + 0.5))
-        End Function
-
-        Private Shared Function ReadMoney(ByVal r As TdsReader, ByVal len As Integer) As Decimal
-            If len = 4 Then Return r.I32() / 10000D
-            Dim hi As Long = r.I32(), lo As Long = r.U32()
-            Return ((hi << 32) Or lo) / 10000D
         End Function
 #End Region
 

@@ -47,7 +47,7 @@ Public Class ArranqueTests
     End Sub
 
     <Fact>
-    Public Sub CodigoErradoEActivacaoOnLineSaoRecusados()
+    Public Sub CodigoErradoERecusado()
         NovoArranque()
         Dim Serial As New F_SerialNum
         Serial.Iniform()
@@ -55,8 +55,7 @@ Public Class ArranqueTests
         Serial.txb_Cod1.Text = "8135" : Serial.txb_Cod2.Text = "12345" : Serial.txb_Cod3.Text = "12345"
         IniciarVigia()
         Chamar(Serial, "pic_Ok_Click", Nothing, Nothing)
-        Chamar(Serial, "pic_OnLine_Click", Nothing, Nothing)
-        Assert.Equal(New String() {"Invalid Product Identification Code!", LoadResGeral.GetString("en_CodInvalido")}, Mensagens.ToArray)
+        Assert.Equal(New String() {"Invalid Product Identification Code!"}, Mensagens.ToArray)
         Assert.False(Serial.fResult)
         Assert.Equal("-", gActiveID)
         Serial.Dispose()

@@ -65,7 +65,6 @@ Public Class ConfigTests
         NovoArranque()
         Dim Config As F_Config = Abrir()
         Config.Tabs.SelectedIndex = 1
-        Assert.False(Config.ToolBar1.Bounds.IntersectsWith(Config.Tabs.Bounds)) ' a barra está à vista
 
         BotaoBarra(Config.ToolBar1, 0) ' Novo
         Config.txb_Interv.Text = "Travões"

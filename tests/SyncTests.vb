@@ -24,9 +24,14 @@ Public Class SyncTests
         Directory.Delete(Pasta, True)
     End Sub
 
+    ' A ligação à base de dados do PC, na forma em que o F_Sincronizacao a escreve
+    Private Function LigacaoPC() As String
+        Return "data source=127.0.0.1," & Servidor.Port & "; user id= sa; password= x; initial catalog=" & SqlServerStandIn.DefaultDatabase & "; persist security info=True;packet size=4096; Connect Timeout = 30;"
+    End Function
+
     ' Executa SQL na base de dados do PC e devolve o primeiro valor
     Private Function PC(ByVal Sql As String, ByVal ParamArray Valores() As Object) As Object
-        Using Ligacao As New SqlConnection(Servidor.ConnectionString())
+        Using Ligacao As New SqlConnection(LigacaoPC())
             Ligacao.Open()
             Dim Cmd As New SqlCommand(Sql, Ligacao)
             For i As Integer = 0 To Valores.Length - 1
@@ -135,7 +140,7 @@ Public Class SyncTests
     <Fact>
     Public Sub ServidorQueDeixaDeResponderMostraOErroENadaSeDaPorEnviado()
         NovoVeiculo(Guid.NewGuid, "Astra")
-        RenvotiaDB = New SqlConnection(Servidor.ConnectionString() & " Connect Timeout = 3;")
+        RenvotiaDB = New SqlConnection(LigacaoPC() & " Connect Timeout = 3;")
         Servidor.Stop()
 
         Botao("pic_Enviar_Click", 0, False)
