@@ -101,7 +101,10 @@ Public Class F_Sync
             M_FuncoesGerais.ShowWaitCursor(False)
             RenvotiaDBCE.Close()
             If Not IsNothing(RenvotiaDB) Then RenvotiaDB.Close()
+            ' Under Mono a form shown from a handler that has just shown a MessageBox may ignore
+            ' Close(); disposing it takes the window away too.
             Me.Close()
+            Me.Dispose()
         End Try
     End Function
 
