@@ -25,10 +25,6 @@ Namespace System.Data.SqlServerCe
             If conn.CurrentTransaction IsNot Nothing Then sc.Transaction = conn.CurrentTransaction.Inner
             For i As Integer = 0 To st.Params.Count - 1
                 Dim ref As SqlCeParamRef = st.Params(i)
-                If ref.Name = "@@IDENTITY" Then
-                    sc.Parameters.Add(New SqliteParameter(ref.SqliteName, conn.LastIdentity))
-                    Continue For
-                End If
                 Dim p As SqlCeParameter = Nothing
                 If ref.Position >= 0 Then
                     If ref.Position < Command.Parameters.Count Then p = Command.Parameters(ref.Position)
@@ -39,7 +35,7 @@ Namespace System.Data.SqlServerCe
                 If p Is Nothing Then
                     Throw New SqlCeException("A parameter is missing. [ Parameter ordinal = " & (i + 1).ToString() & " ]", 25000, Nothing)
                 End If
-                sc.Parameters.Add(New SqliteParameter(ref.SqliteName, SqlCeTypes.ToStorage(p.Value, ref.TargetType, If(p.TypeSet, SqlCeTypes.CeTypeOf(p.SqlDbType), ""))))
+                sc.Parameters.Add(New SqliteParameter(ref.SqliteName, SqlCeTypes.ToStorage(p.Value, ref.TargetType)))
             Next
             Return sc
         End Function
@@ -59,13 +55,6 @@ Namespace System.Data.SqlServerCe
                 End If
                 Dim n As Integer = sc.ExecuteNonQuery()
                 sc.Dispose()
-                If st.IdentitySql <> "" AndAlso n > 0 Then
-                    Using ic As SqliteCommand = Command.Connection.SqliteConnection.CreateCommand()
-                        ic.CommandText = st.IdentitySql
-                        Dim v As Object = ic.ExecuteScalar()
-                        Command.Connection.LastIdentity = If(v Is Nothing, DBNull.Value, v)
-                    End Using
-                End If
                 If st.CountsRows Then
                     If RecordsAffected < 0 Then RecordsAffected = 0
                     RecordsAffected += n

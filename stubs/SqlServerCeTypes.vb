@@ -1,6 +1,7 @@
 ' Stand-in for SQL Server Compact (System.Data.SqlServerCe) over SQLite: the SQL CE types and how their
 ' values are kept in SQLite. Written for this project (not the vendor's code).
 ' Storage: uniqueidentifier as upper-case text, datetime as 'yyyy-MM-dd HH:mm:ss' text, bit as 0/1.
+' The types are those the program's tables declare, and float (what SUM and ROUND give over real).
 
 Imports System.Globalization
 
@@ -16,30 +17,14 @@ Namespace System.Data.SqlServerCe
         ''' gives "nvarchar", "uniqueidentifier ROWGUIDCOL" gives "uniqueidentifier"); "" when unknown.</summary>
         Public Shared Function CeTypeOfDeclared(ByVal declared As String) As String
             Dim d As String = If(declared, "").Trim().ToLowerInvariant()
-            If d = "" Then Return ""
-            Dim p As Integer = d.IndexOf("("c)
-            If p >= 0 Then d = d.Substring(0, p).Trim()
-            d = Text.RegularExpressions.Regex.Replace(d, "\s+", " ")
-            If d.StartsWith("national character varying") OrElse d.StartsWith("national char varying") OrElse
-               d.StartsWith("nvarchar") OrElse d.StartsWith("varchar") OrElse d.StartsWith("character varying") OrElse
-               d.StartsWith("text") Then Return "nvarchar"
-            If d.StartsWith("national character") OrElse d.StartsWith("national char") OrElse d.StartsWith("nchar") OrElse
-               d.StartsWith("char") Then Return "nchar"
-            If d.StartsWith("ntext") OrElse d.StartsWith("national text") Then Return "ntext"
+            If d.StartsWith("national character varying") Then Return "nvarchar"
             If d.StartsWith("uniqueidentifier") Then Return "uniqueidentifier"
             If d.StartsWith("bit") Then Return "bit"
-            If d.StartsWith("datetime") OrElse d.StartsWith("smalldatetime") OrElse d = "date" Then Return "datetime"
+            If d.StartsWith("datetime") Then Return "datetime"
             If d.StartsWith("real") Then Return "real"
-            If d.StartsWith("float") OrElse d.StartsWith("double") Then Return "float"
             If d.StartsWith("smallint") Then Return "smallint"
-            If d.StartsWith("tinyint") Then Return "tinyint"
-            If d.StartsWith("bigint") Then Return "bigint"
             If d.StartsWith("int") Then Return "int"
-            If d.StartsWith("image") OrElse d.StartsWith("blob") Then Return "image"
-            If d.StartsWith("varbinary") OrElse d.StartsWith("binary varying") Then Return "varbinary"
-            If d.StartsWith("binary") Then Return "binary"
-            If d.StartsWith("money") Then Return "money"
-            If d.StartsWith("numeric") OrElse d.StartsWith("decimal") OrElse d.StartsWith("dec") Then Return "numeric"
+            If d.StartsWith("image") Then Return "image"
             Return ""
         End Function
 
@@ -58,16 +43,13 @@ Namespace System.Data.SqlServerCe
         ''' <summary>Column size as GetSchemaTable gives it (bytes, or characters for text).</summary>
         Public Shared Function SizeOf(ByVal ceType As String, ByVal declaredSize As Integer) As Integer
             Select Case ceType
-                Case "nvarchar", "nchar" : Return If(declaredSize > 0, declaredSize, 4000)
-                Case "ntext" : Return 536870911
+                Case "nvarchar" : Return If(declaredSize > 0, declaredSize, 4000)
                 Case "image" : Return 1073741823
-                Case "varbinary", "binary" : Return If(declaredSize > 0, declaredSize, 8000)
                 Case "uniqueidentifier" : Return 16
-                Case "bit", "tinyint" : Return 1
+                Case "bit" : Return 1
                 Case "smallint" : Return 2
                 Case "int", "real" : Return 4
-                Case "bigint", "float", "datetime", "money" : Return 8
-                Case "numeric" : Return 19
+                Case "float", "datetime" : Return 8
                 Case Else : Return -1
             End Select
         End Function
@@ -81,10 +63,7 @@ Namespace System.Data.SqlServerCe
                 Case "float" : Return GetType(Double)
                 Case "int" : Return GetType(Integer)
                 Case "smallint" : Return GetType(Short)
-                Case "tinyint" : Return GetType(Byte)
-                Case "bigint" : Return GetType(Long)
-                Case "image", "varbinary", "binary" : Return GetType(Byte())
-                Case "numeric", "money" : Return GetType(Decimal)
+                Case "image" : Return GetType(Byte())
                 Case Else : Return GetType(String)
             End Select
         End Function
@@ -98,35 +77,8 @@ Namespace System.Data.SqlServerCe
                 Case "float" : Return SqlDbType.Float
                 Case "int" : Return SqlDbType.Int
                 Case "smallint" : Return SqlDbType.SmallInt
-                Case "tinyint" : Return SqlDbType.TinyInt
-                Case "bigint" : Return SqlDbType.BigInt
                 Case "image" : Return SqlDbType.Image
-                Case "varbinary" : Return SqlDbType.VarBinary
-                Case "binary" : Return SqlDbType.Binary
-                Case "numeric" : Return SqlDbType.Decimal
-                Case "money" : Return SqlDbType.Money
-                Case "nchar" : Return SqlDbType.NChar
-                Case "ntext" : Return SqlDbType.NText
                 Case Else : Return SqlDbType.NVarChar
-            End Select
-        End Function
-
-        Public Shared Function CeTypeOf(ByVal t As SqlDbType) As String
-            Select Case t
-                Case SqlDbType.UniqueIdentifier : Return "uniqueidentifier"
-                Case SqlDbType.Bit : Return "bit"
-                Case SqlDbType.DateTime, SqlDbType.SmallDateTime, SqlDbType.Date, SqlDbType.DateTime2 : Return "datetime"
-                Case SqlDbType.Real : Return "real"
-                Case SqlDbType.Float : Return "float"
-                Case SqlDbType.Int : Return "int"
-                Case SqlDbType.SmallInt : Return "smallint"
-                Case SqlDbType.TinyInt : Return "tinyint"
-                Case SqlDbType.BigInt : Return "bigint"
-                Case SqlDbType.Image : Return "image"
-                Case SqlDbType.VarBinary, SqlDbType.Binary, SqlDbType.Timestamp : Return "varbinary"
-                Case SqlDbType.Decimal, SqlDbType.Money, SqlDbType.SmallMoney : Return "numeric"
-                Case SqlDbType.NText, SqlDbType.Text : Return "ntext"
-                Case Else : Return "nvarchar"
             End Select
         End Function
 
@@ -134,15 +86,12 @@ Namespace System.Data.SqlServerCe
             Select Case t
                 Case SqlDbType.UniqueIdentifier : Return DbType.Guid
                 Case SqlDbType.Bit : Return DbType.Boolean
-                Case SqlDbType.DateTime, SqlDbType.SmallDateTime, SqlDbType.Date, SqlDbType.DateTime2 : Return DbType.DateTime
+                Case SqlDbType.DateTime : Return DbType.DateTime
                 Case SqlDbType.Real : Return DbType.Single
                 Case SqlDbType.Float : Return DbType.Double
                 Case SqlDbType.Int : Return DbType.Int32
                 Case SqlDbType.SmallInt : Return DbType.Int16
-                Case SqlDbType.TinyInt : Return DbType.Byte
-                Case SqlDbType.BigInt : Return DbType.Int64
-                Case SqlDbType.Image, SqlDbType.VarBinary, SqlDbType.Binary, SqlDbType.Timestamp : Return DbType.Binary
-                Case SqlDbType.Decimal, SqlDbType.Money, SqlDbType.SmallMoney : Return DbType.Decimal
+                Case SqlDbType.Image : Return DbType.Binary
                 Case Else : Return DbType.String
             End Select
         End Function
@@ -151,24 +100,14 @@ Namespace System.Data.SqlServerCe
             Select Case t
                 Case DbType.Guid : Return SqlDbType.UniqueIdentifier
                 Case DbType.Boolean : Return SqlDbType.Bit
-                Case DbType.DateTime, DbType.Date, DbType.Time, DbType.DateTime2 : Return SqlDbType.DateTime
+                Case DbType.DateTime : Return SqlDbType.DateTime
                 Case DbType.Single : Return SqlDbType.Real
                 Case DbType.Double : Return SqlDbType.Float
                 Case DbType.Int32 : Return SqlDbType.Int
                 Case DbType.Int16 : Return SqlDbType.SmallInt
-                Case DbType.Byte : Return SqlDbType.TinyInt
-                Case DbType.Int64 : Return SqlDbType.BigInt
-                Case DbType.Binary : Return SqlDbType.VarBinary
-                Case DbType.Decimal, DbType.Currency : Return SqlDbType.Decimal
+                Case DbType.Binary : Return SqlDbType.Image
                 Case Else : Return SqlDbType.NVarChar
             End Select
-        End Function
-
-        Private Shared ReadOnly GuidPattern As New Text.RegularExpressions.Regex(
-            "^\{?[0-9a-fA-F]{8}-[0-9a-fA-F]{4}-[0-9a-fA-F]{4}-[0-9a-fA-F]{4}-[0-9a-fA-F]{12}\}?$")
-
-        Public Shared Function LooksLikeGuid(ByVal s As String) As Boolean
-            Return s IsNot Nothing AndAlso s.Length >= 36 AndAlso s.Length <= 38 AndAlso GuidPattern.IsMatch(s)
         End Function
 
         ''' <summary>A GUID's stored form: upper case, no braces.</summary>
@@ -176,17 +115,11 @@ Namespace System.Data.SqlServerCe
             Return g.ToString("D").ToUpperInvariant()
         End Function
 
-        Private Shared ReadOnly DateFormats As String() = {
-            "yyyy-MM-dd HH:mm:ss", "yyyy-MM-dd HH:mm:ss.FFFFFFF", "yyyy-MM-dd", "yyyy-MM-ddTHH:mm:ss", "yyyy-MM-ddTHH:mm:ss.FFFFFFF",
-            "yyyy-MM-dd H:m", "yyyy-MM-dd H:m:s", "yyyy/MM/dd", "yyyy/MM/dd H:m:s", "yyyyMMdd",
-            "M-d-yyyy", "M/d/yyyy", "M.d.yyyy", "M-d-yyyy H:m", "M-d-yyyy H:m:s", "M/d/yyyy H:m", "M/d/yyyy H:m:s",
-            "M/d/yyyy h:m:s tt", "M-d-yyyy h:m:s tt", "M/d/yyyy h:m tt",
-            "M-d-yy", "M/d/yy",
-            "H:m", "H:m:s", "H:m:s.FFF", "h:m tt", "h:m:s tt",
-            "MMM d yyyy", "MMM d yyyy h:mmtt", "d MMM yyyy", "d MMM yyyy H:m:s"}
+        ''' <summary>The stored form, the date the program writes (MM-dd-yyyy) and the time it writes (H:m).</summary>
+        Private Shared ReadOnly DateFormats As String() = {DateFormat, "M-d-yyyy", "H:m"}
 
-        ''' <summary>Reads a date or time written the ways SQL CE takes them (us_english: month first);
-        ''' a time alone falls on 1900-01-01, as in SQL Server.</summary>
+        ''' <summary>Reads a date or time written the ways the program writes them (month first); a time
+        ''' alone falls on 1900-01-01, as in SQL Server.</summary>
         Public Shared Function TryParseDate(ByVal s As String, ByRef d As Date) As Boolean
             If s Is Nothing Then Return False
             Dim t As String = s.Trim()
@@ -205,60 +138,31 @@ Namespace System.Data.SqlServerCe
         End Function
 
         ''' <summary>The value kept in SQLite for a program value written into a column of type targetType
-        ''' ("" when the column is unknown); paramType is the type a parameter was given, if any.</summary>
-        Public Shared Function ToStorage(ByVal v As Object, ByVal targetType As String, Optional ByVal paramType As String = "") As Object
+        ''' ("" when the column is unknown).</summary>
+        Public Shared Function ToStorage(ByVal v As Object, ByVal targetType As String) As Object
             If v Is Nothing OrElse TypeOf v Is DBNull Then Return DBNull.Value
-            Dim target As String = If(String.IsNullOrEmpty(targetType), If(paramType, ""), targetType)
+            Dim target As String = If(targetType, "")
             If TypeOf v Is Guid Then Return GuidText(DirectCast(v, Guid))
             If TypeOf v Is Date Then Return DateText(DirectCast(v, Date))
             If TypeOf v Is Boolean Then Return If(DirectCast(v, Boolean), 1L, 0L)
             If TypeOf v Is Byte() Then Return v
-            If TypeOf v Is TimeSpan Then Return DateText(New Date(1900, 1, 1).Add(DirectCast(v, TimeSpan)))
-            If TypeOf v Is Char Then v = CStr(v)
             If TypeOf v Is Single Then v = Double.Parse(CSng(v).ToString("R", CultureInfo.InvariantCulture), CultureInfo.InvariantCulture)
-            If TypeOf v Is Decimal Then v = CDbl(v)
             If TypeOf v Is String Then
                 Dim s As String = DirectCast(v, String)
-                Select Case target
-                    Case "uniqueidentifier"
-                        Dim g As Guid
-                        If Guid.TryParse(s.Trim(), g) Then Return GuidText(g)
-                        Return s
-                    Case "datetime"
-                        Dim d As Date
-                        If s.Trim() = "" Then Return "1900-01-01 00:00:00"
-                        If TryParseDate(s, d) Then Return DateText(d)
-                        Throw New SqlCeException("There was a syntax error in the date format. [ expression = " & s & " ]", 25933, Nothing)
-                    Case "bit"
-                        Dim b As Boolean
-                        If Boolean.TryParse(s.Trim(), b) Then Return If(b, 1L, 0L)
-                        Dim n As Double
-                        If Double.TryParse(s.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, n) Then Return If(n <> 0, 1L, 0L)
-                        Return s
-                    Case "int", "smallint", "tinyint", "bigint"
-                        Dim n As Long
-                        If Long.TryParse(s.Trim(), NumberStyles.Integer, CultureInfo.InvariantCulture, n) Then Return n
-                        Return s
-                    Case "real", "float", "numeric", "money"
-                        Dim n As Double
-                        If Double.TryParse(s.Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, n) Then Return n
-                        Return s
-                    Case "nvarchar", "nchar", "ntext"
-                        Return s
-                    Case Else
-                        If LooksLikeGuid(s.Trim()) Then Return GuidText(New Guid(s.Trim()))
-                        Return s
-                End Select
+                If target = "uniqueidentifier" Then
+                    Dim g As Guid
+                    If Guid.TryParse(s.Trim(), g) Then Return GuidText(g)
+                End If
+                Return s
             End If
             ' Numbers
             If target = "bit" Then Return If(CDbl(v) <> 0, 1L, 0L)
             If TypeOf v Is Double Then
-                If target = "int" OrElse target = "smallint" OrElse target = "tinyint" OrElse target = "bigint" Then Return CLng(Math.Round(CDbl(v)))
+                If target = "int" OrElse target = "smallint" Then Return CLng(Math.Round(CDbl(v)))
                 Return v
             End If
-            If TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Short OrElse TypeOf v Is Byte OrElse
-               TypeOf v Is SByte OrElse TypeOf v Is UShort OrElse TypeOf v Is UInteger OrElse TypeOf v Is ULong Then
-                If target = "real" OrElse target = "float" OrElse target = "numeric" OrElse target = "money" Then Return CDbl(v)
+            If TypeOf v Is Integer OrElse TypeOf v Is Long OrElse TypeOf v Is Short OrElse TypeOf v Is Byte Then
+                If target = "real" Then Return CDbl(v)
                 Return CLng(v)
             End If
             Return v.ToString()
@@ -290,10 +194,7 @@ Namespace System.Data.SqlServerCe
                     Case "float" : Return CDbl(Number(v))
                     Case "int" : Return CInt(Number(v))
                     Case "smallint" : Return CShort(Number(v))
-                    Case "tinyint" : Return CByte(Number(v))
-                    Case "bigint" : Return CLng(Number(v))
-                    Case "numeric", "money" : Return CDec(Number(v))
-                    Case "image", "varbinary", "binary"
+                    Case "image"
                         If TypeOf v Is Byte() Then Return v
                         If TypeOf v Is Guid Then Return DirectCast(v, Guid).ToByteArray()
                         Return Text.Encoding.UTF8.GetBytes(v.ToString())

@@ -30,6 +30,7 @@ Public Class AbastecTests
     <Fact>
     Public Sub AbastecimentoGuardaAsDuasUnidadesESobeOOdometroDoVeiculo()
         Dim Abastec As F_Abastec = Preparar(Today.AddDays(-7), 9500)
+        Assert.Equal("Seat Ibiza", Abastec.lbl_Veiculo.Text)
         Assert.Equal("0.69", Abastec.txb_CustoLtr.Text.Replace(DecSep, "."))
 
         Abastec.txb_NKm.Text = "10500"
@@ -39,10 +40,12 @@ Public Class AbastecTests
         BotaoBarra(Abastec.ToolBar1, 9) ' Gravar
 
         Dim Galoes As Single = Conversoes(3, 40), CustoG As Single = Conversoes(4, 0.69), ValorG As Single = 27.6
-        Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Abastecimentos WHERE del=0 AND ins=1 AND ab_Veiculo=? AND ab_Km=10500 AND ab_Miles=? " &
-                                     "AND ab_Litros=40 AND ABS(ab_Galoes-?)<0.001 AND ABS(ab_CustoL-0.69)<0.001 AND ABS(ab_CustoG-?)<0.001 " &
-                                     "AND ABS(ab_ValorL-27.6)<0.001 AND ABS(ab_ValorG-?)<0.001",
-                                     Veiculo, CInt(Conversoes(1, 10500)), Galoes, CustoG, ValorG)))
+        Dim Sql As String = "SELECT {0} FROM Abastecimentos WHERE del=0 AND ins=1 AND ab_Veiculo=? AND ab_Km=10500 AND ab_Miles=? AND ab_Litros=40"
+        Assert.Equal(1, CInt(Escalar(String.Format(Sql, "COUNT(1)"), Veiculo, CInt(Conversoes(1, 10500)))))
+        For Each Valor As Object() In New Object()() {New Object() {"ab_Galoes", Galoes}, New Object() {"ab_CustoL", 0.69}, New Object() {"ab_CustoG", CustoG},
+                                                      New Object() {"ab_ValorL", 27.6}, New Object() {"ab_ValorG", ValorG}}
+            Assert.Equal(CDbl(Valor(1)), CDbl(Escalar(String.Format(Sql, Valor(0)), Veiculo, CInt(Conversoes(1, 10500)))), 3)
+        Next
         Assert.Equal(10500, CInt(Escalar("SELECT ve_Km FROM Veiculos WHERE ve_Cod=?", Veiculo)))
         Assert.Equal(CInt(Conversoes(1, 10500)), CInt(Escalar("SELECT ve_Miles FROM Veiculos WHERE ve_Cod=?", Veiculo)))
         ' O ecrã mostra o abastecimento guardado, o mais recente dos dois

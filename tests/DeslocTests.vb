@@ -13,8 +13,9 @@ Public Class DeslocTests
     Private Function Abrir() As F_Desloc
         NovoArranque()
         Executar("INSERT INTO Veiculos (ve_Cod, ve_Marca, ve_Modelo, ve_Matricula, ve_Km, ve_Miles, ve_Combust, ve_KmIni, ve_MiIni) " &
-                 "VALUES (?, 'Fiat', 'Punto', 'BB-22-22', 50300, 31261, ?, 0, 0), (?, 'Opel', 'Corsa', 'AA-11-11', 12000, 7458, ?, 0, 0)",
-                 Fiat, New Guid("440B3620-D04E-40B0-BCF9-AF2DC6420D7D"), Opel, New Guid("B6A1D28D-155D-41DB-9FB6-83496F0CBDBA"))
+                 "VALUES (?, 'Fiat', 'Punto', 'BB-22-22', 50300, 31261, ?, 0, 0)", Fiat, New Guid("440B3620-D04E-40B0-BCF9-AF2DC6420D7D"))
+        Executar("INSERT INTO Veiculos (ve_Cod, ve_Marca, ve_Modelo, ve_Matricula, ve_Km, ve_Miles, ve_Combust, ve_KmIni, ve_MiIni) " &
+                 "VALUES (?, 'Opel', 'Corsa', 'AA-11-11', 12000, 7458, ?, 0, 0)", Opel, New Guid("B6A1D28D-155D-41DB-9FB6-83496F0CBDBA"))
         Executar("INSERT INTO Deslocacoes (de_Cod, de_Veiculo, de_Viagem, de_DataIni, de_DataFim, de_HorasIni, de_HorasFim, de_HoraIni, de_MinIni, " &
                  "de_HoraFim, de_MinFim, de_KmIni, de_MilesIni, de_KmFim, de_MilesFim, de_Servico, de_Obs) " &
                  "VALUES (?, ?, 'Braga visit', ?, ?, '14:0', '18:10', 14, 0, 18, 10, 50000, 31075, 50300, 31261, 0, '')",
@@ -139,8 +140,9 @@ Public Class DeslocTests
         Despesa(Despesas, 1, Today.AddDays(-1), "3.2", "Garage")
         BotaoBarra(Despesas.ToolBar1, 7)
 
-        Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Despesas WHERE desp_Desloc=? AND desp_Tipo=0 AND ABS(desp_Valor-12.5)<0.001 " &
-                                     "AND desp_Data=? AND desp_Descricao='Motorway' AND ins=1 AND del=0", Braga, Today.AddDays(-2))))
+        Dim Sql As String = "SELECT {0} FROM Despesas WHERE desp_Desloc=? AND desp_Tipo=0 AND desp_Data=? AND desp_Descricao='Motorway' AND ins=1 AND del=0"
+        Assert.Equal(1, CInt(Escalar(String.Format(Sql, "COUNT(1)"), Braga, Today.AddDays(-2))))
+        Assert.Equal(12.5, CDbl(Escalar(String.Format(Sql, "desp_Valor"), Braga, Today.AddDays(-2))), 3)
         Assert.Equal("Garage", Despesas.txb_Descricao.Text) ' a despesa guardada, a mais recente
         Assert.Equal("1/2", Despesas.lbl_TotalReg.Text)
 
