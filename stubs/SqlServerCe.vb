@@ -94,8 +94,6 @@ Namespace System.Data.SqlServerCe
         Friend OpenReaders As New List(Of SqlCeDataReader)
         ''' <summary>Column types of the tables, kept while the schema does not change.</summary>
         Friend SchemaCache As Object
-        ''' <summary>The value the last INSERT gave an IDENTITY column (@@IDENTITY).</summary>
-        Friend LastIdentity As Object = DBNull.Value
 
         Public Sub New()
         End Sub
