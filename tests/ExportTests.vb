@@ -65,12 +65,13 @@ Public Class ExportTests
     Public Sub FormatoEscolhidoPeloTeclado()
         Dim Teclas = Sub(Lista As ComboBox, Setas As Integer)
                          Lista.Focus()
-                         Dim XplatUI As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
                          Dim Msg As Type = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+                         Dim PostMessage As Reflection.MethodInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage",
+                             Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static, Nothing, {GetType(IntPtr), Msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
                          Dim Alvo As IntPtr = If(Lista.Controls.Cast(Of Control).FirstOrDefault(Function(c) c.Focused), Lista).Handle
                          For Each Tecla As Keys In Enumerable.Repeat(Keys.Down, Setas).Concat({Keys.Enter})
                              For Each WM As Integer In {&H100, &H101}
-                                 XplatUI.GetMethod("PostMessage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static, Nothing, {GetType(IntPtr), Msg, GetType(IntPtr), GetType(IntPtr)}, Nothing).Invoke(Nothing, {Alvo, [Enum].ToObject(Msg, WM), New IntPtr(Tecla), IntPtr.Zero})
+                                 PostMessage.Invoke(Nothing, {Alvo, [Enum].ToObject(Msg, WM), New IntPtr(Tecla), IntPtr.Zero})
                                  Application.DoEvents()
                              Next
                          Next
