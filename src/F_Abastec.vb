@@ -754,8 +754,8 @@ Public Class F_Abastec
     End Sub
 
     ''' <summary>
-    ''' Returns True when validation, the future-date check or either odometer range check stops the
-    ''' save, so callers cancel their own action. Other exits return False.
+    ''' Returns True when validation, the future-date check, either odometer range check or an error
+    ''' stops the save, so callers cancel their own action. Other exits return False.
     ''' </summary>
     Private Function SavInfo() As Boolean
         Dim CustoGal As Single, CustoLtr As Single, TotalGal As Single
@@ -771,7 +771,7 @@ Public Class F_Abastec
 
         Try '******************************************************************************
 
-            If dtp_Data.Value > Today Then
+            If dtp_Data.Value.Date > Today Then
                 MsgBox(LoadResGlobal.GetString(AppIdioma + "_DataSup"), MsgBoxStyle.Exclamation)
                 Return True
             End If
@@ -847,7 +847,7 @@ Public Class F_Abastec
                 ShowWaitCursor(False)
                 If MsgBox(SubstituirTexto(LoadResGlobal.GetString(AppIdioma + "_OdomInferior"), vbCrLf), _
                                 MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation) = MsgBoxResult.No Then
-                    Exit Function
+                    Return True
                 End If
             ElseIf CInt(txb_NKm.Text.Trim) > CInt(Odometro) Then
 
@@ -883,7 +883,8 @@ Public Class F_Abastec
                 ' The key comes from the database's NewId() and is reused after the write to find
                 ' the saved row.
                 GUIDNovo = CType(cmd.ExecuteScalar, Guid)
-
+            Else
+                GUIDNovo = CType(Dt_Main.Rows(RegNum).Item(MainTableKeys), Guid)
             End If
 
             ' Validação para colocar os valores com PONTOS
@@ -986,24 +987,21 @@ Public Class F_Abastec
             Dt_Grid.Clear()
             Adp_Grid.Fill(Dt_Grid)
 
-            ' --------------------- Determina a posição do novo registo--------------------
+            ' --------------------- Determina a posição do registo gravado--------------------
             Try
                 Dim mFind As Integer
-                If RegNovo = True Then
-                    Dim RowIdx As Object() = {Format(dtp_Data.Value, "MM-dd-yyyy"), GUIDNovo}
-                    ' The view sort is derived from MainTableSort: "ORDER BY ab_Data DESC" becomes
-                    ' "ab_Data , ab_Cod". Changing MainTableSort's wording changes this key, and
-                    ' RowIdx must list its values in the same column order.
-                    Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & _
-                                                            ", " & MainTableKeys
-                    mFind = Dt_Main.DefaultView.Find(RowIdx)
+                Dim RowIdx As Object() = {Format(dtp_Data.Value, "MM-dd-yyyy"), GUIDNovo}
+                ' The view sort is derived from MainTableSort: "ORDER BY ab_Data DESC" becomes
+                ' "ab_Data , ab_Cod". Changing MainTableSort's wording changes this key, and
+                ' RowIdx must list its values in the same column order.
+                Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & _
+                                                        ", " & MainTableKeys
+                mFind = Dt_Main.DefaultView.Find(RowIdx)
 
-                    ' The view's index is mapped back to the row's place in Dt_Main, which is
-                    ' sorted the other way. When the new row is not found, or Find throws and the
-                    ' empty Catch below swallows it, RegNum keeps its old value.
-                    If mFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(mFind).Row)
-
-                End If
+                ' The view's index is mapped back to the row's place in Dt_Main, which is
+                ' sorted the other way. When the row is not found, or Find throws and the
+                ' empty Catch below swallows it, RegNum keeps its old value.
+                If mFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(mFind).Row)
 
             Catch exc As Exception ' Ocorre devido à mudança de ordenação no grid do form
             End Try
@@ -1019,9 +1017,11 @@ Public Class F_Abastec
         Catch oErc As System.Data.SqlServerCe.SqlCeException
             ShowWaitCursor(False)
             MsgBox(CStr(oErc.NativeError) & " - " & oErc.Message, MsgBoxStyle.OkOnly)
+            SavInfo = True
         Catch oExc As Exception
             ShowWaitCursor(False)
             MsgBox(CStr(Err.Number) & " - " & Err.Description, MsgBoxStyle.OkOnly)
+            SavInfo = True
         Finally
             ' The connection is closed on every path, including the early returns above.
             RenvotiaDBCE.Close()

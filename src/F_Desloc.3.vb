@@ -60,12 +60,13 @@ Partial Public Class F_Desloc
         UpDown_MinFim.Text = CStr(Dt_Main.Rows(RegNum).Item("de_MinFim"))
 
 
-        ' The distance is filled in only when the end reading exceeds the start. With equal or
-        ' lower readings the box keeps whatever it held. Example: 1250.5 − 1200 gives 50.5.
+        ' The distance is the end reading less the start, and 0 when the end is not above the
+        ' start. Example: 1250.5 − 1200 gives 50.5.
         If CSng(txb_FimKm.Text) > CSng(txb_IniKm.Text) Then
             txb_TotalKm.Text = CStr(Math.Round(GetPureValue(txb_FimKm.Text) - GetPureValue(txb_IniKm.Text), 2))
 
-
+        Else
+            txb_TotalKm.Text = "0"
         End If
 
         ' The fields now match the saved row, so nothing needs saving.

@@ -32,17 +32,17 @@ Partial Public Class F_Desloc
                 Return True
             End If
             ''Datas superiores as da machine
-            If dtp_DataIni.Value > Today Or dtp_DataFim.Value > Today Then
+            If dtp_DataIni.Value.Date > Today Or dtp_DataFim.Value.Date > Today Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
                 Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DataSup"), 48)
                 Return True
             End If
             '//DateLess End!
-            Dim DataIni As Date = dtp_DataIni.Value & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraIni.Text, "0") & _
+            Dim DataIni As Date = dtp_DataIni.Value.Date & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraIni.Text, "0") & _
             ":" & M_FuncoesGerais.CEmpty(UpDown_MinIni.Text, "0") & ":00")
             ' A blank end time counts as 23:59 and a blank start as 00:00, so both blank on the
             ' same day passes the order check below; these values are only compared, never stored.
-            Dim DataFim As Date = dtp_DataFim.Value & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraFim.Text, "23") & _
+            Dim DataFim As Date = dtp_DataFim.Value.Date & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraFim.Text, "23") & _
             ":" & M_FuncoesGerais.CEmpty(UpDown_MinFim.Text, "59") & ":00")
             If DataIni > DataFim Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
@@ -63,14 +63,14 @@ Partial Public Class F_Desloc
             FimDouble = M_FuncoesGerais.GetPureValue(txb_FimKm.Text.Trim)     'Checking Veiculos Odometer
             OdoDouble = M_FuncoesGerais.GetPureValue(Odometro)
             ' An end reading below the vehicle's odometer needs a Yes to go on and leaves the
-            ' odometer as it is; No ends the save, returning False.
+            ' odometer as it is; No ends the save, returning True (nothing saved).
             If FimDouble < OdoDouble Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
                 ' 52 asks Yes/No with an exclamation icon; 48 alone shows only the exclamation
                 ' icon.
                 If MsgBox(M_FuncoesGerais.SubstituirTexto(LoadResGlobal.GetString(AppIdioma + "_OdomInferior"), vbCrLf), 52) = MsgBoxResult.Yes Then
                 Else
-                    Exit Function
+                    Return True
 
                 End If
             ElseIf M_FuncoesGerais.GetPureValue(txb_FimKm.Text.Trim) > M_FuncoesGerais.GetPureValue(Odometro) Then                           'Case Saved is higher than Veiculos Odo, Update Odo to the new Higher 
@@ -105,6 +105,8 @@ Partial Public Class F_Desloc
                     RenvotiaDBCE.Open()
                 End If
                 NovoCodigo = UpdCmd.ExecuteScalar
+            Else
+                NovoCodigo = Dt_Main.Rows(RegNum).Item(MainTableKeys)
             End If
 
             ' Each reading is stored in both units, converted from the unit in use.
@@ -178,20 +180,19 @@ Partial Public Class F_Desloc
             Dt_Grid.Clear()
             Adp_Grid.Fill(Dt_Grid)
             Try
-                If RegNovo Then
-                    Dim LocalInterval As Integer
-                    Dim FindStr As Object() = New Object(1) {Format(dtp_DataIni.Value, "MM-dd-yyyy"), NovoCodigo}
-                    ' Find needs the view sorted on the same columns as FindStr, date first and
-                    ' key last, so "ORDER BY " and "DESC" are stripped from MainTableSort and the
-                    ' key is added.
-                    Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
-                    LocalInterval = Dt_Main.DefaultView.Find(FindStr)
-                    ' The view's index is mapped back to the row's place in Dt_Main, which is
-                    ' sorted the other way. When the new row is not found, RegNum keeps its old
-                    ' position; any error in this lookup is ignored.
-                    If LocalInterval <> -1 Then
-                        RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(LocalInterval).Row)
-                    End If
+                ' The saved row, new or edited, is found again, as its date may have moved it.
+                Dim LocalInterval As Integer
+                Dim FindStr As Object() = New Object(1) {Format(dtp_DataIni.Value, "MM-dd-yyyy"), NovoCodigo}
+                ' Find needs the view sorted on the same columns as FindStr, date first and
+                ' key last, so "ORDER BY " and "DESC" are stripped from MainTableSort and the
+                ' key is added.
+                Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
+                LocalInterval = Dt_Main.DefaultView.Find(FindStr)
+                ' The view's index is mapped back to the row's place in Dt_Main, which is
+                ' sorted the other way. When the row is not found, RegNum keeps its old
+                ' position; any error in this lookup is ignored.
+                If LocalInterval <> -1 Then
+                    RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(LocalInterval).Row)
                 End If
             Catch ex As Exception
 
@@ -204,9 +205,11 @@ Partial Public Class F_Desloc
         Catch x As SqlServerCe.SqlCeException
             Call M_FuncoesGerais.ShowWaitCursor(False)
             Call MsgBox(x.NativeError & " - " & x.Message)
+            SavInfo = True
         Catch
             Call M_FuncoesGerais.ShowWaitCursor(False)
             Call MsgBox(Err.Number & " - " & Err.Description)
+            SavInfo = True
         Finally
             ' The connection is closed on every path, including early returns and errors.
             RenvotiaDBCE.Close()

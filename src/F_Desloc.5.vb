@@ -199,9 +199,9 @@ Partial Public Class F_Desloc
         If txb_TotalKm.Text <> "" Then
             sblQuerie.Append(MainTable)
             If App_Km Then
-                sblQuerie.Append(".de_KmFim =")
+                sblQuerie.Append(".de_KmFim - " & MainTable & ".de_KmIni =")
             Else
-                sblQuerie.Append(".de_MilesFim =")
+                sblQuerie.Append(".de_MilesFim - " & MainTable & ".de_MilesIni =")
             End If
             sblQuerie.Append(Str(GetPureValue(txb_TotalKm.Text)))
             sblQuerie.Append(" AND ")
@@ -659,7 +659,7 @@ Partial Public Class F_Desloc
     Private Sub txbMax255_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txb_Notas.KeyPress
         Dim txb_Obj As TextBox = sender
 
-        If txb_Obj.Text.Length >= 255 Then
+        If txb_Obj.Text.Length >= 255 And Not (Asc(e.KeyChar) = 8) Then
             Beep()
             e.Handled = True
         Else
@@ -677,7 +677,7 @@ Partial Public Class F_Desloc
     Private Sub txbMax100_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txb_Viagem.KeyPress
         Dim txb_Obj As TextBox = sender
 
-        If txb_Obj.Text.Length >= 100 Then
+        If txb_Obj.Text.Length >= 100 And Not (Asc(e.KeyChar) = 8) Then
             Beep()
             e.Handled = True
         Else

@@ -396,8 +396,7 @@ Public Class F_Despesas
         txb_Descricao.Text = Dt_Main.Rows(RegNum).Item("desp_Descricao")
 
         MostraReg = False
-        ' Reset at the end, because setting dtp_Data above fires its ValueChanged handler, which
-        ' sets InfoAlt without checking MostraReg.
+        ' The fields now match the saved row, so nothing needs saving.
         InfoAlt = False
 
         ShowWaitCursor(False)
@@ -415,8 +414,8 @@ Public Class F_Despesas
     End Sub
 
     ''' <summary>
-    ''' Returns True when nothing was saved (missing field or date outside the trip) and False after
-    ''' the command runs. The Catch branches exit with the default False.
+    ''' Returns True when nothing was saved (missing field, date outside the trip or an error) and
+    ''' False after the command runs.
     ''' </summary>
     Private Function SavInfo() As Boolean
         If Validar() Then
@@ -426,7 +425,7 @@ Public Class F_Despesas
 
         Try
             ' Both ends of the range are allowed. A date equal to DataIni or DataFim is accepted.
-            If dtp_Data.Value < DataIni Or dtp_Data.Value > DataFim Then
+            If dtp_Data.Value.Date < DataIni Or dtp_Data.Value.Date > DataFim Then
                 MsgBox(LoadResLocal.GetString(AppIdioma & "_DataMal"), MsgBoxStyle.Exclamation)
                 SavInfo = True
                 Exit Function
@@ -481,7 +480,7 @@ Public Class F_Despesas
             Cmd.ExecuteNonQuery()
             SavInfo = False
             ' Both tables are reloaded, so RegNum may now point to a different row. The block
-            ' below corrects it only for new records.
+            ' below finds the saved record again.
             Dt_Main.Clear()
             Adp_Main.Fill(Dt_Main)
 
@@ -490,22 +489,20 @@ Public Class F_Despesas
             Adp_Grid.Fill(Dt_Grid)
 
             Try
-                If RegNovo = True Then
-                    'Filtrar a tabela em memória para calcular a posição do novo registo na grelha.
-                    Dim sFind(1) As Object
-                    sFind(0) = Format(dtp_Data.Value, "MM-dd-yyyy")
-                    sFind(1) = CmdGui
+                'Filtrar a tabela em memória para calcular a posição do registo gravado na grelha.
+                Dim sFind(1) As Object
+                sFind(0) = Format(dtp_Data.Value, "MM-dd-yyyy")
+                sFind(1) = CmdGui
 
-                    ' Builds the sort from MainTableSort. "ORDER BY desp_Data DESC" becomes
-                    ' "desp_Data , desp_Cod" (ascending). The elements of sFind must follow this
-                    ' column order: date first, key second.
-                    Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
-                    ' Find returns -1 when there is no match. In that case RegNum keeps its old
-                    ' value. A match is mapped back to the row's place in Dt_Main, which is sorted
-                    ' the other way.
-                    Dim iFind As Integer = Dt_Main.DefaultView.Find(sFind)
-                    If iFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(iFind).Row)
-                End If
+                ' Builds the sort from MainTableSort. "ORDER BY desp_Data DESC" becomes
+                ' "desp_Data , desp_Cod" (ascending). The elements of sFind must follow this
+                ' column order: date first, key second.
+                Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
+                ' Find returns -1 when there is no match. In that case RegNum keeps its old
+                ' value. A match is mapped back to the row's place in Dt_Main, which is sorted
+                ' the other way.
+                Dim iFind As Integer = Dt_Main.DefaultView.Find(sFind)
+                If iFind <> -1 Then RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(iFind).Row)
             Catch ex As System.Exception
                 'Se não for possível efectuar a ordenação mantém-se o registo actual.
             End Try
@@ -526,10 +523,12 @@ Public Class F_Despesas
         Catch ex As SqlCeException
             ShowWaitCursor(False)
             MsgBox(ex.NativeError & " - " & ex.Message)
+            SavInfo = True
             Exit Function
         Catch
             ShowWaitCursor(False)
             MsgBox(Err.Number & " - " & Err.Description)
+            SavInfo = True
             Exit Function
         Finally
             RenvotiaDBCE.Close()
@@ -757,7 +756,7 @@ Public Class F_Despesas
     End Sub
 
     Private Sub dtp_Data_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtp_Data.ValueChanged
-        If InfoAlt = False Then
+        If InfoAlt = False And MostraReg = False Then
             InfoAlt = True
             BotoesVisible(False)
         End If

@@ -112,11 +112,66 @@ Public Class DeslocTests
         Assert.True(Desloc.IsDisposed)
     End Sub
 
+    <Fact>
+    Public Sub ViagemDeHojeNavegadaEditadaEPesquisadaPeloTotal()
+        Dim Desloc As F_Desloc = Abrir()
+        Desloc.cmb_Veiculo.SelectedIndex = 0
+        BotaoBarra(Desloc.ToolBar1, 6) ' Ok: a viagem a Braga, 300 km
+        BotaoBarra(Desloc.ToolBar1, 8)
+        Preencher(Desloc, "Porto run", Now.Date.AddHours(10), 8, 0, 50300, 9, 0, 50300) ' hoje, com a hora no calendário
+        Mensagens.Clear()
+        BotaoBarra(Desloc.ToolBar1, 9)
+        Assert.Empty(Mensagens)
+        Assert.Equal(1, CInt(Escalar("SELECT COUNT(1) FROM Deslocacoes WHERE de_Viagem='Porto run' AND de_DataIni=?", Today)))
+
+        ' A distância segue o registo mostrado, também quando as leituras são iguais
+        BotaoBarra(Desloc.ToolBar1, 2) ' Seguinte: Braga
+        Assert.Equal("300", Desloc.txb_TotalKm.Text)
+        BotaoBarra(Desloc.ToolBar1, 1) ' Anterior: Porto
+        Assert.Equal("0", Desloc.txb_TotalKm.Text)
+
+        ' Com a data mudada para antes de Braga, o ecrã mostra a viagem gravada no seu novo lugar
+        CType(Campo(Desloc, "_dtp_DataIni"), DateTimePicker).Value = Today.AddDays(-3)
+        CType(Campo(Desloc, "_dtp_DataFim"), DateTimePicker).Value = Today.AddDays(-3)
+        BotaoBarra(Desloc.ToolBar1, 9)
+        Assert.Equal("Porto run", Desloc.txb_Viagem.Text)
+        Assert.Equal("2/2", Desloc.lbl_TotalReg.Text)
+
+        ' Pesquisa pela distância
+        BotaoBarra(Desloc.ToolBar1, 5)
+        Desloc.txb_TotalKm.Text = "300"
+        Responder(MsgBoxResult.No)
+        BotaoBarra(Desloc.ToolBar1, 6)
+        Assert.Equal("Braga visit", Desloc.txb_Viagem.Text)
+        Assert.Equal("1/1", Desloc.lbl_TotalReg.Text)
+        BotaoBarra(Desloc.ToolBar1, 7)
+
+        ' Nas caixas de texto cheias, o retrocesso passa
+        For Each Caixa As Object() In New Object()() {New Object() {Desloc.txb_Viagem, "txbMax100_KeyPress", 100},
+                                                      New Object() {Desloc.txb_Notas, "txbMax255_KeyPress", 255}}
+            CType(Caixa(0), TextBox).Text = New String("x"c, Caixa(2))
+            Dim Tecla As New KeyPressEventArgs(ChrW(8))
+            Chamar(Desloc, Caixa(1), Caixa(0), Tecla)
+            Assert.False(Tecla.Handled)
+        Next
+
+        ' Uma viagem nova abaixo do odómetro do veículo, recusada na pergunta: o ecrã fica aberto
+        BotaoBarra(Desloc.ToolBar1, 8)
+        Preencher(Desloc, "Short hop", Today, 10, 0, 50000, 11, 0, 50100)
+        Responder(MsgBoxResult.Yes, MsgBoxResult.No)
+        Desloc.Close()
+        Assert.False(Desloc.IsDisposed)
+        Assert.Equal(0, CInt(Escalar("SELECT COUNT(1) FROM Deslocacoes WHERE de_Viagem='Short hop'")))
+        Responder(MsgBoxResult.No)
+        Desloc.Close()
+    End Sub
+
     Private Viagens As F_Desloc ' o ecrã das deslocações por trás das despesas
 
     ' As despesas da viagem do Fiat, abertas pelo seu botão no ecrã das deslocações
-    Private Function AbrirDespesas() As F_Despesas
+    Private Function AbrirDespesas(Optional ByVal Partida As Integer = -2) As F_Despesas
         Viagens = Abrir()
+        Executar("UPDATE Deslocacoes SET de_DataIni=?", Today.AddDays(Partida))
         Viagens.cmb_Veiculo.SelectedIndex = 0
         BotaoBarra(Viagens.ToolBar1, 6) ' Ok da pesquisa sem critérios
         Chamar(Viagens, "bt_Despesas_Click", Nothing, Nothing)
@@ -157,6 +212,27 @@ Public Class DeslocTests
         BotaoBarra(Despesas.ToolBar1, 8) ' Apagar
         Assert.Equal("Motorway", Escalar("SELECT desp_Descricao FROM Despesas WHERE del=1"))
         Assert.Equal(1, Grelha.Rows.Count)
+        Despesas.Close()
+        Viagens.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DespesaNavegadaSemEdicaoEEditadaMostradaNoSeuLugar()
+        Dim Despesas As F_Despesas = AbrirDespesas(-4)
+        Despesa(Despesas, 0, Today.AddDays(-3), "12.5", "Motorway")
+        BotaoBarra(Despesas.ToolBar1, 7)
+        BotaoBarra(Despesas.ToolBar1, 6)
+        Despesa(Despesas, 1, Today.AddDays(-2), "3.2", "Garage")
+        BotaoBarra(Despesas.ToolBar1, 7)
+        BotaoBarra(Despesas.ToolBar1, 2) ' Seguinte: outra data, e nada editado
+        Assert.Equal("Motorway", Despesas.txb_Descricao.Text)
+        Assert.True(Despesas.ToolBar1.Buttons(6).Visible) ' Novo
+        Assert.False(Despesas.ToolBar1.Buttons(7).Visible) ' Gravar
+
+        CType(Campo(Despesas, "_dtp_Data"), DateTimePicker).Value = Today.AddDays(-1)
+        BotaoBarra(Despesas.ToolBar1, 7)
+        Assert.Equal("Motorway", Despesas.txb_Descricao.Text)
+        Assert.Equal("1/2", Despesas.lbl_TotalReg.Text)
         Despesas.Close()
         Viagens.Close()
     End Sub
