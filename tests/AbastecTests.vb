@@ -75,6 +75,37 @@ Public Class AbastecTests
     End Sub
 
     <Fact>
+    Public Sub AbastecimentoEditadoPesquisadoEApagadoNaGrelha()
+        Dim Abastec As F_Abastec = Preparar(Today.AddDays(-10), 9000, Today.AddDays(-5), 9500)
+        BotaoBarra(Abastec.ToolBar1, 11) ' Cancelar o novo: 1/2, o de 9500 km
+        ' Mudado para antes do outro e abaixo do odómetro do veículo: o Não à pergunta deixa o ecrã
+        ' aberto; gravado, é mostrado no seu novo lugar
+        CType(Campo(Abastec, "_dtp_Data"), DateTimePicker).Value = Today.AddDays(-12)
+        Abastec.txb_NKm.Text = "8000"
+        Responder(MsgBoxResult.Yes, MsgBoxResult.No)
+        Abastec.Close()
+        Assert.False(Abastec.IsDisposed)
+        Responder(MsgBoxResult.Yes)
+        BotaoBarra(Abastec.ToolBar1, 9)
+        Assert.Equal("8000", Abastec.txb_NKm.Text)
+        Assert.Equal("2/2", Abastec.lbl_TotalReg.Text)
+
+        ' Pesquisa sem critérios: o primeiro é o mostrado
+        BotaoBarra(Abastec.ToolBar1, 5)
+        BotaoBarra(Abastec.ToolBar1, 6)
+        Assert.Equal("9000", Abastec.txb_NKm.Text)
+        Assert.Equal("1/2", Abastec.lbl_TotalReg.Text)
+
+        ' Na grelha, a linha escolhida é a que se apaga
+        Chamar(Abastec, "pic_Grelha_Click", Nothing, Nothing)
+        Abastec.dGrid.CurrentRowIndex = 1
+        Responder(MsgBoxResult.Yes)
+        BotaoBarra(Abastec.ToolBar1, 10)
+        Assert.Equal(8000, CInt(Escalar("SELECT ab_Km FROM Abastecimentos WHERE del=1")))
+        Abastec.Close()
+    End Sub
+
+    <Fact>
     Public Sub AbastecimentoSemQuantidadeNaoGuardaNada()
         Dim Abastec As F_Abastec = Preparar(Today.AddDays(-7), 9500)
         Abastec.txb_NKm.Text = "10500"

@@ -130,6 +130,15 @@ Public Class DeslocTests
         BotaoBarra(Desloc.ToolBar1, 1) ' Anterior: Porto
         Assert.Equal("0", Desloc.txb_TotalKm.Text)
 
+        ' Pesquisa pela distância, depois sem critérios: as duas
+        BotaoBarra(Desloc.ToolBar1, 5)
+        Desloc.txb_TotalKm.Text = "300"
+        BotaoBarra(Desloc.ToolBar1, 6)
+        Assert.Equal("Braga visit", Desloc.txb_Viagem.Text)
+        Assert.Equal("1/1", Desloc.lbl_TotalReg.Text)
+        BotaoBarra(Desloc.ToolBar1, 5)
+        BotaoBarra(Desloc.ToolBar1, 6)
+
         ' Com a data mudada para antes de Braga, o ecrã mostra a viagem gravada no seu novo lugar
         CType(Campo(Desloc, "_dtp_DataIni"), DateTimePicker).Value = Today.AddDays(-3)
         CType(Campo(Desloc, "_dtp_DataFim"), DateTimePicker).Value = Today.AddDays(-3)
@@ -137,14 +146,14 @@ Public Class DeslocTests
         Assert.Equal("Porto run", Desloc.txb_Viagem.Text)
         Assert.Equal("2/2", Desloc.lbl_TotalReg.Text)
 
-        ' Pesquisa pela distância
-        BotaoBarra(Desloc.ToolBar1, 5)
-        Desloc.txb_TotalKm.Text = "300"
-        Responder(MsgBoxResult.No)
-        BotaoBarra(Desloc.ToolBar1, 6)
-        Assert.Equal("Braga visit", Desloc.txb_Viagem.Text)
-        Assert.Equal("1/1", Desloc.lbl_TotalReg.Text)
-        BotaoBarra(Desloc.ToolBar1, 7)
+        ' Na grelha, a linha escolhida é a que se apaga
+        BotaoBarra(Desloc.ToolBar1, 0) ' Primeiro: Braga
+        Chamar(Desloc, "pic_Grelha_Click", Nothing, Nothing)
+        Desloc.dGrid.CurrentRowIndex = 1
+        Responder(MsgBoxResult.Yes)
+        BotaoBarra(Desloc.ToolBar1, 10)
+        Assert.Equal("Porto run", Escalar("SELECT de_Viagem FROM Deslocacoes WHERE del=1"))
+        Chamar(Desloc, "pic_Form_Click", Nothing, Nothing)
 
         ' Nas caixas de texto cheias, o retrocesso passa
         For Each Caixa As Object() In New Object()() {New Object() {Desloc.txb_Viagem, "txbMax100_KeyPress", 100},
