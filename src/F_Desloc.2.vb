@@ -569,8 +569,8 @@ Partial Public Class F_Desloc
 
         If EmPesq = True Then
 
-            ' Pesquisar's result decides the mode. On 0 search mode ends and RegNum is kept. On 1
-            ' it ends and RegNum goes back to 0. On 2 the fields are cleared and search mode
+            ' Pesquisar's result decides the mode. On 0 and 1 search mode ends and the record
+            ' Pesquisar showed stays at RegNum. On 2 the fields are cleared and search mode
             ' stays.
             Select Case Pesquisar()
                 Case 0
@@ -586,7 +586,6 @@ Partial Public Class F_Desloc
                     txb_TotalKm.ReadOnly = False
                 Case 1
                     EmPesq = False
-                    RegNum = 0
                     chk_Data.Visible = False
                     pic_SearchMode.Visible = False
                     UpDown_HoraIni.Enabled = True

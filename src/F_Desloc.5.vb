@@ -233,6 +233,7 @@ Partial Public Class F_Desloc
             Dt_Main.Rows.Clear()
             Adp_Main.Fill(Dt_Main)
 
+            RegNum = 0
             MostraRegistos()
 
             Exit Function

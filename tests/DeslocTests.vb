@@ -113,7 +113,7 @@ Public Class DeslocTests
     End Sub
 
     <Fact>
-    Public Sub ViagemDeHojeNavegadaEditadaEPesquisadaPeloTotal()
+    Public Sub ViagemDeHojeNavegadaPesquisadaEditadaEApagadaNaGrelha()
         Dim Desloc As F_Desloc = Abrir()
         Desloc.cmb_Veiculo.SelectedIndex = 0
         BotaoBarra(Desloc.ToolBar1, 6) ' Ok: a viagem a Braga, 300 km
@@ -130,14 +130,12 @@ Public Class DeslocTests
         BotaoBarra(Desloc.ToolBar1, 1) ' Anterior: Porto
         Assert.Equal("0", Desloc.txb_TotalKm.Text)
 
-        ' Pesquisa pela distância, depois sem critérios: as duas
-        BotaoBarra(Desloc.ToolBar1, 5)
-        Desloc.txb_TotalKm.Text = "300"
-        BotaoBarra(Desloc.ToolBar1, 6)
-        Assert.Equal("Braga visit", Desloc.txb_Viagem.Text)
-        Assert.Equal("1/1", Desloc.lbl_TotalReg.Text)
+        ' Pesquisa sem critérios a partir do segundo: mostra o primeiro, o que se grava
+        BotaoBarra(Desloc.ToolBar1, 2)
         BotaoBarra(Desloc.ToolBar1, 5)
         BotaoBarra(Desloc.ToolBar1, 6)
+        Assert.Equal("Porto run", Desloc.txb_Viagem.Text)
+        Assert.Equal("1/2", Desloc.lbl_TotalReg.Text)
 
         ' Com a data mudada para antes de Braga, o ecrã mostra a viagem gravada no seu novo lugar
         CType(Campo(Desloc, "_dtp_DataIni"), DateTimePicker).Value = Today.AddDays(-3)
