@@ -110,7 +110,7 @@ Module DT_Picker
     ''' </summary>
     Public Function SetDTP_Format(ByVal DTPr_hWnd As IntPtr, ByVal strFormat As String) As Boolean
         Try
-            SendMessageSTR(DTPr_hWnd, DTM_SETFORMATW, 0, CType(strFormat, Char()))
+            SendMessageSTR(DTPr_hWnd, DTM_SETFORMATW, 0, CType(strFormat & vbNullChar, Char()))
             Return True
         Catch ex As Exception
             Return False
@@ -241,11 +241,11 @@ Module DT_Picker
             End If
 
             If ShowNone = False Then
-                NieUwePickerKoekie = CreateWindowEx(0, DATETIMEPICK_CLASS.ToCharArray, "".ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
+                NieUwePickerKoekie = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
             Else
                 ' DTS_SHOWNONE adds a check box so the user can leave the date empty. The style
                 ' bits are distinct, so adding them is the same as Or.
-                NieUwePickerKoekie = CreateWindowEx(0, DATETIMEPICK_CLASS.ToCharArray, "".ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER + DTS_SHOWNONE, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
+                NieUwePickerKoekie = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER + DTS_SHOWNONE, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
             End If
 
             If NieUwePickerKoekie.Equals(IntPtr.Zero) Then

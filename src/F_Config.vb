@@ -112,12 +112,12 @@ Public Class F_Config
                         QuerieSQLCE.CommandText = "INSERT INTO Aux_TipInterv (AuxTI_Desc,Ins) VALUES ('" & _
                         Replace(txb_Interv.Text.Trim, "'", "´") & "',1)"
                     Else
-                        ' An update needs a selected item; with none, Items(-1) throws and the
-                        ' general Catch shows the message.
+                        ' An update needs the item shown in the box (its Tag), which the list may
+                        ' have left already; with none, the general Catch shows the message.
                         QuerieSQLCE.CommandText = "UPDATE Aux_TipInterv SET AuxTI_Desc='" & _
                          Replace(txb_Interv.Text.Trim, "'", "´") & _
                          "', Upd=1 WHERE AuxTI_Cod='" & _
-                         CType(lst_Intervencao.Items(lst_Intervencao.SelectedIndex), C_CombosGUID).Codigo.ToString & "'"
+                         CType(txb_Interv.Tag, C_CombosGUID).Codigo.ToString & "'"
                     End If
                     If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
                     QuerieSQLCE.ExecuteNonQuery()
@@ -356,6 +356,7 @@ Public Class F_Config
                 Disparou = False
             ElseIf SavRegHelper = MsgBoxResult.No Then 'Não gravar
                 InfoAlt = False
+                IntervAlt = False
                 SavRegTest = False
                 Disparou = False
             Else 'cancelar
@@ -531,8 +532,19 @@ Public Class F_Config
     Private Sub lst_Intervencao_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lst_Intervencao.SelectedIndexChanged
         ' -1 comes from reloading or deleting, and must not start a save prompt.
         If lst_Intervencao.SelectedIndex = -1 Then Exit Sub
+        Dim Escolhido As Guid = CType(lst_Intervencao.SelectedItem, C_CombosGUID).Codigo
         If (Not SavRegTest()) Then 'Cancela todo o processo
+            ' As on closing, SavInfo leaves a pending intervention edit, written here; saving
+            ' reloads the list, so the item chosen is then selected again.
+            If IntervAlt Then
+                bt_Gravar_Click(Nothing, Nothing)
+                For Each Item As C_CombosGUID In lst_Intervencao.Items
+                    If Item.Codigo = Escolhido Then lst_Intervencao.SelectedItem = Item
+                Next
+                Exit Sub
+            End If
             txb_Interv.Visible = True
+            txb_Interv.Tag = lst_Intervencao.SelectedItem
             txb_Interv.Text = CType(lst_Intervencao.Items(lst_Intervencao.SelectedIndex), C_CombosGUID).Descricao
             lbl_TotalReg.Text = CStr(lst_Intervencao.SelectedIndex + 1) & "/" & CStr(lst_Intervencao.Items.Count())
             Call AlterVisible(True)

@@ -115,7 +115,7 @@ Public Class F_Estatistica
                 dr.Close()
                 ' Picks the quantity of the row holding both the latest date and the highest
                 ' odometer; the date goes into the SQL text as MM-dd-yyyy.
-                cmd.CommandText = "SELECT " & c_ab_Litros & " FROM Abastecimentos WHERE ab_Veiculo = @ve_Cod AND ab_Data = '" & Format(DataActual, "MM-dd-yyyy") & "' AND " & c_ab_Km & " = " & CStr(OdometroUltAbast)
+                cmd.CommandText = "SELECT " & c_ab_Litros & " FROM Abastecimentos WHERE Del = 0 AND ab_Veiculo = @ve_Cod AND ab_Data = '" & Format(DataActual, "MM-dd-yyyy") & "' AND " & c_ab_Km & " = " & CStr(OdometroUltAbast)
 
                 QuantUlt = cmd.ExecuteScalar 'Quantidade da ultima altura
                 txb_QuantUlt.Text = Math.Round(QuantUlt, 2)

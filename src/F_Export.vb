@@ -555,7 +555,8 @@ Public Class F_Export
                             strLinha = strLinha & M_Principal.LoadResGeral.GetString("despesa" & Resultado_CE(intCol).ToString) & strSeparador
 
                         ElseIf InStr(UCase(Resultado_CE.GetDataTypeName(intCol)), "VARCHAR") <> 0 Then
-                            strLinha = strLinha & strLimitador & M_FuncoesGerais.CNull(Resultado_CE(intCol), " ") & strLimitador & strSeparador
+                            ' A delimiter inside the text is doubled, so the value stays one field.
+                            strLinha = strLinha & strLimitador & Replace(M_FuncoesGerais.CNull(Resultado_CE(intCol), " "), strLimitador, strLimitador & strLimitador) & strLimitador & strSeparador
 
                         ElseIf InStr(UCase(Resultado_CE.GetDataTypeName(intCol)), "BIT") <> 0 Then
                             strLinha = strLinha & Replace(Replace(M_FuncoesGerais.CNull(Resultado_CE(intCol).ToString, "False"), "True", "[x]"), "False", " ") & strSeparador

@@ -46,9 +46,10 @@ Public Class F_Idiomas
                 If M_Principal.QuerieDBCE.State = ConnectionState.Closed Then M_Principal.QuerieDBCE.Open()
                 ' There is no WHERE clause, so every App_Config row gets the new language and
                 ' upd=1.
-                Dim cmd As New System.Data.SqlServerCe.SqlCeCommand("UPDATE App_Config SET AppCon_Idioma= @idioma, upd=1", M_Principal.QuerieDBCE)
-                cmd.Parameters.AddWithValue("@idioma", M_Principal.AppIdioma)
-                cmd.ExecuteNonQuery()
+                Using cmd As New System.Data.SqlServerCe.SqlCeCommand("UPDATE App_Config SET AppCon_Idioma= @idioma, upd=1", M_Principal.QuerieDBCE)
+                    cmd.Parameters.AddWithValue("@idioma", M_Principal.AppIdioma)
+                    cmd.ExecuteNonQuery()
+                End Using
 
                 Me.Text = M_Principal.LoadResGeral.GetString(M_Principal.AppIdioma & "_Idioma")
                 lbl_Form.Text = Me.Text

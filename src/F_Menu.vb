@@ -204,8 +204,9 @@ LabCont:
                         MsgBox(CStr(Err().Number) & " - " & exImg.Message, MsgBoxStyle.Critical)
                         LoadImagem(Me.pic_Fundo, "Splash.jpg", True, "")
                     Finally
-                        bw.Close()
-                        fs.Close()
+                        If Not bw Is Nothing Then bw.Close()
+                        If Not fs Is Nothing Then fs.Close()
+                        sqlDataReader.Close()
                         If File.Exists(filePath) Then
                             File.Delete(filePath)
                         End If
@@ -377,8 +378,9 @@ LabCont:
                     MsgBox(CStr(Err().Number) & " - " & exImg.Message, MsgBoxStyle.Critical)
                     LoadImagem(Me.pic_Fundo, "Final.gif", True, "")
                 Finally
-                    bw.Close()
-                    fs.Close()
+                    If Not bw Is Nothing Then bw.Close()
+                    If Not fs Is Nothing Then fs.Close()
+                    sqlDataReader.Close()
                     If File.Exists(filePath) Then
                         File.Delete(filePath)
                     End If
@@ -536,8 +538,8 @@ LabCont:
 
         If f_Revisoes.Iniform Then
             f_Revisoes.Show()
-            ShowWaitCursor(False)
         End If
+        ShowWaitCursor(False)
 
     End Sub
 

@@ -42,7 +42,8 @@ Public Class F_Sincronizacao
                 Dim CmdSql As SqlCeCommand
                 Try
                     M_FuncoesGerais.ShowWaitCursor(True)
-                    ' Cria nova ligaçao ao servidor
+                    ' Cria nova ligaçao ao servidor; a do teste anterior é fechada
+                    If Not IsNothing(RenvotiaDB) Then RenvotiaDB.Close()
                     RenvotiaDB = New SqlConnection("data source=" & txb_Servidor.Text.Trim & "; user id= " & EncDec("<encoded-user-id>", 3) & "; password= " & EncDec("<encoded-password>", 3) & "; initial catalog=" & txb_BaseDados.Text.Trim & "; persist security info=True;packet size=4096; Connect Timeout = 30;")
                     RenvotiaDB.Open()
 
@@ -85,11 +86,14 @@ Public Class F_Sincronizacao
                 Catch exp As SqlCeException
                     BDConnect = False
                     MsgBox(exp.NativeError & " - " & exp.Message, MsgBoxStyle.Critical)
+                    ' The server connection opened before the local save failed, so it is closed.
+                    RenvotiaDB.Close()
                     RenvotiaDB = Nothing
                 Catch
                     ' Nao conseguiu ligar a BDados
                     BDConnect = False
                     MsgBox(Err.Number & " - " & Err.Description, MsgBoxStyle.Exclamation)
+                    If Not IsNothing(RenvotiaDB) Then RenvotiaDB.Close()
                     RenvotiaDB = Nothing
                 End Try
             Finally

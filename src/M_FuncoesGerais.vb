@@ -34,6 +34,8 @@ Module M_FuncoesGerais
     Public Const SND_MEMORY As Int32 = &H4              ' lpszSoundName points to a memory file 
     ' The PlaySound function is declared as taking three arguments
     Public Declare Function PlaySound Lib "coredll.dll" Alias "PlaySound" (ByVal szSound As Byte(), ByVal hMod As IntPtr, ByVal playSoundFlags As Int32) As Int32
+    ' The sound being played asynchronously, pinned until the next one stops and replaces it
+    Private SomPreso As GCHandle
 
     ' Criar chave de Registry
     Public RegKeySoftware As New OpenNETCF.WinAPI.Registry.RegKey, RegKeySoftwareRenvotia As New OpenNETCF.WinAPI.Registry.RegKey, RegKeySoftwareRenvotiaApp As New OpenNETCF.WinAPI.Registry.RegKey, RegKeyCtrPanel As New OpenNETCF.WinAPI.Registry.RegKey, RegKeyCtrPanelOwner As New OpenNETCF.WinAPI.Registry.RegKey
@@ -141,6 +143,7 @@ Module M_FuncoesGerais
             End If
 
             ' FINALMENTE!
+            ShowWaitCursor(False)
             Return True
         Catch e As Exception
             MsgBox(Err.Number & " - " & e.Message, MsgBoxStyle.Critical)
@@ -248,7 +251,7 @@ Module M_FuncoesGerais
     ' Para verificar se uma aplicação já está em execução
     Function IsRunning(ByVal WindowName As String) As Boolean
         Dim WndHView As Integer ' Store the handle of this window
-        WndHView = FindWindow(Nothing, WindowName.ToCharArray)
+        WndHView = FindWindow(Nothing, (WindowName & vbNullChar).ToCharArray)
         If WndHView <> 0 Then
             SetForegroundWindow(WndHView)
             Return True
@@ -274,6 +277,8 @@ Module M_FuncoesGerais
 
         Dim buffer(CInt(br.Length)) As Byte
         br.Read(buffer, 0, Int(br.Length))
+        If SomPreso.IsAllocated Then PlaySound(Nothing, IntPtr.Zero, 0) : SomPreso.Free()
+        SomPreso = GCHandle.Alloc(buffer, GCHandleType.Pinned)
         PlaySound(buffer, IntPtr.Zero, SND_MEMORY Or SND_ASYNC)
     End Sub
 

@@ -168,11 +168,13 @@ Module M_Principal
                 App_Km = CBool(DtReaderApp.Item("AppCon_KmMil"))
                 App_Ltr = CBool(DtReaderApp.Item("AppCon_LitGal"))
                 AppIdioma = DtReaderApp.Item("AppCon_Idioma").ToString
+                DtReaderApp.Close()
                 QuerieDBCE.Close()
                 CmdAux3 = Nothing
                 DtReaderApp = Nothing
                 VerConfig = True
             Else
+                DtReaderApp.Close()
                 QuerieDBCE.Close()
                 QuerieDBCE.Open()
                 If AppIdioma = "" Then AppIdioma = "en"
@@ -183,7 +185,7 @@ Module M_Principal
                 App_Km = True
                 App_Ltr = True
                 AppDemo = False
-                InfoDefault()
+                If Not InfoDefault() Then Return False
                 VerConfig = True
             End If
             If VerConfig Then

@@ -62,6 +62,17 @@ Public Class ArranqueTests
     End Sub
 
     <Fact>
+    Public Sub PublicidadeSemFicheiroMostraSoUmErro()
+        NovoArranque()
+        Executar("INSERT INTO Publicidade (pub_Local, pub_Inicio, pub_Fim) VALUES (0, ?, ?)", Today.AddDays(-1), Today.AddDays(5))
+        IniciarVigia()
+        Dim Menu As New F_Menu
+        Menu.Show()
+        Assert.Single(Mensagens)
+        Menu.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub ActualizacaoOnLineDeixaAsTabelasComoOServicoResponde()
         NovoArranque()
         Executar("INSERT INTO Publicidade (pub_Local, pub_Inicio, pub_Fim, pub_FileName) VALUES (0, ?, ?, 'velha.jpg')", Today.AddDays(-10), Today.AddDays(-1))

@@ -105,4 +105,25 @@ Public Class ConfigTests
         Config.Close()
     End Sub
 
+    <Fact>
+    Public Sub EdicaoDeTipoGuardadaAoEscolherOutroERecusadaAoFechar()
+        NovoArranque()
+        For Each Tipo As String In New String() {"Pneus", "Travões"}
+            Executar("INSERT INTO Aux_TipInterv (AuxTI_Cod, AuxTI_Desc) VALUES (?, ?)", Guid.NewGuid, Tipo)
+        Next
+        Dim Config As F_Config = Abrir()
+        Config.Tabs.SelectedIndex = 1
+        Config.lst_Intervencao.SelectedIndex = 0
+        Config.txb_Interv.Text = "Pneus novos" : Chamar(Config, "txb_Interv_KeyPress", Config.txb_Interv, New KeyPressEventArgs("s"c))
+        Config.lst_Intervencao.SelectedIndex = 1 ' Gravar alterações? Sim
+        Assert.Equal("Pneus novos", Escalar("SELECT AuxTI_Desc FROM Aux_TipInterv WHERE upd = 1"))
+        Assert.Equal("Travões", Config.txb_Interv.Text)
+
+        Config.txb_Interv.Text = "Travões ABS" : Chamar(Config, "txb_Interv_KeyPress", Config.txb_Interv, New KeyPressEventArgs("S"c))
+        Responder(MsgBoxResult.No)
+        Config.Close()
+        Assert.True(Config.IsDisposed)
+        Assert.Equal(0, CInt(Escalar("SELECT COUNT(1) FROM Aux_TipInterv WHERE AuxTI_Desc = 'Travões ABS'")))
+    End Sub
+
 End Class

@@ -47,4 +47,13 @@ Public Class EstatisticaTests
         Estatistica.Close()
     End Sub
 
+    <Fact>
+    Public Sub AbastecimentoApagadoEReintroduzidoNaoConta()
+        Dim Estatistica As F_Estatistica = Abrir(New Date(2024, 3, 1), 10400, 30, New Date(2024, 3, 15), 10900, 99, New Date(2024, 3, 15), 10900, 40)
+        Executar("UPDATE Abastecimentos SET del = 1 WHERE ab_Litros = 99")
+        Estatistica.cmb_Veiculo.SelectedIndex = -1 : Estatistica.cmb_Veiculo.SelectedIndex = 0
+        Assert.Equal("40", Estatistica.txb_QuantUlt.Text)
+        Estatistica.Close()
+    End Sub
+
 End Class

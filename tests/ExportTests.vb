@@ -60,6 +60,12 @@ Public Class ExportTests
         Assert.Equal(Linhas, Exportar("Refuellings_" & Format(Today, "dd_MM_yyyy") & ".csv", Sub(Export) Return))
     End Sub
 
+    <Fact>
+    Public Sub AspasNoTextoSaoDobradas()
+        Assert.Equal(Linhas.Select(Function(l) l.Replace("Ibiza", "Ibiza """"FR""""")),
+                     Exportar("Refuellings_" & Format(Today, "dd_MM_yyyy") & ".csv", Sub(Export) Executar("UPDATE Veiculos SET ve_Modelo = ?", "Ibiza ""FR""")))
+    End Sub
+
     ' .txt, Tab e ' escolhidos com as setas: cada tecla entra na fila de mensagens da lista, como a do teclado
     <Fact>
     Public Sub FormatoEscolhidoPeloTeclado()

@@ -165,6 +165,10 @@ Public Class SyncTests
         Ecra.txb_BaseDados.Text = SqlServerStandIn.DefaultDatabase
         Chamar(Ecra, "bt_Connect_Click", Nothing, Nothing)
         Assert.Equal(Ecra.LoadResLocal.GetString("en_LigacaoOk"), Mensagens(3))
+        ' Um novo teste fecha a ligação do anterior
+        Dim Anterior As SqlConnection = RenvotiaDB
+        Chamar(Ecra, "bt_Connect_Click", Nothing, Nothing)
+        Assert.Equal(ConnectionState.Closed, Anterior.State)
         Ecra.Close()
     End Sub
 
