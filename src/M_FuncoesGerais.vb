@@ -143,7 +143,6 @@ Module M_FuncoesGerais
             End If
 
             ' FINALMENTE!
-            ShowWaitCursor(False)
             Return True
         Catch e As Exception
             MsgBox(Err.Number & " - " & e.Message, MsgBoxStyle.Critical)
