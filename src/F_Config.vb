@@ -104,7 +104,7 @@ Public Class F_Config
 
                 Try
                     Dim QuerieSQLCE As New SqlCeCommand
-                    QuerieSQLCE.Connection = QuerieDBCE
+                    QuerieSQLCE.Connection = RenvotiaDBCE
 
                     If RegNovo Then
                         ' The text is built into the SQL string, so apostrophes become ´ to keep
@@ -119,7 +119,7 @@ Public Class F_Config
                          "', Upd=1 WHERE AuxTI_Cod='" & _
                          CType(txb_Interv.Tag, C_CombosGUID).Codigo.ToString & "'"
                     End If
-                    If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
+                    If RenvotiaDBCE.State = ConnectionState.Closed Then RenvotiaDBCE.Open()
                     QuerieSQLCE.ExecuteNonQuery()
                     ' The flags are cleared only after a successful write, so after an error the
                     ' close prompt still sees the change.
@@ -132,7 +132,7 @@ Public Class F_Config
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.OKOnly Or MsgBoxStyle.Critical)
                 Finally
-                    QuerieDBCE.Close()
+                    RenvotiaDBCE.Close()
                 End Try
             End If
 
@@ -168,15 +168,15 @@ Public Class F_Config
                         QuerieSQLCE = New SqlCeCommand( _
                                      "Select COUNT(1) from RevTipInterv WHERE del=0 AND rti_Interv ='" & CType _
                                     (lst_Intervencao.Items(lst_Intervencao.SelectedIndex), C_CombosGUID).Codigo.ToString _
-                                     & "'", QuerieDBCE)
-                        If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
+                                     & "'", RenvotiaDBCE)
+                        If RenvotiaDBCE.State = ConnectionState.Closed Then RenvotiaDBCE.Open()
 
 
                         ' Deleting is refused while any undeleted RevTipInterv row still uses this
                         ' type.
                         If QuerieSQLCE.ExecuteScalar > 0 Then 'The intervencao is associated with documents
                             MsgBox(LoadResGlobal.GetString(AppIdioma & "_Interv"), MsgBoxStyle.Information)
-                            QuerieDBCE.Close()
+                            RenvotiaDBCE.Close()
                             Exit Sub
                         End If
 
@@ -198,7 +198,7 @@ Public Class F_Config
                     End Try
 
                 Finally
-                    QuerieDBCE.Close()
+                    RenvotiaDBCE.Close()
                 End Try
                 ' This is skipped when the delete is refused, because Exit Sub leaves before it,
                 ' although the outer Finally still closes the connection.
@@ -218,10 +218,10 @@ Public Class F_Config
         If Validar() = True Then Return True
 
         Dim ConvQuerieSQLCE As New SqlCeCommand
-        ConvQuerieSQLCE.Connection = QuerieDBCE
+        ConvQuerieSQLCE.Connection = RenvotiaDBCE
         'Actualizar Km, milhas, litros e galões 
         Try
-            QuerieDBCE.Open()
+            RenvotiaDBCE.Open()
 
             ' CInt of a Boolean gives -1 for True and 0 for False, so Km and Litros are stored as
             ' -1 and Miles and Gallons as 0.
@@ -320,7 +320,7 @@ Public Class F_Config
             MsgBox(ex.Message, MsgBoxStyle.OKOnly Or MsgBoxStyle.Critical)
             SavInfo = True
         Finally
-            QuerieDBCE.Close()
+            RenvotiaDBCE.Close()
         End Try
 
         VerConfig()
@@ -384,10 +384,10 @@ Public Class F_Config
     Private Sub CarregarCusto()
         Dim QuerieDataReader As SqlCeDataReader
         ' The connection is opened without a state check, so it must be closed when this runs.
-        Dim QuerieSQLCostCE As New SqlCeCommand("Select * from Aux_Combustivel", QuerieDBCE)
+        Dim QuerieSQLCostCE As New SqlCeCommand("Select * from Aux_Combustivel", RenvotiaDBCE)
 
         ShowWaitCursor(True)
-        QuerieDBCE.Open()
+        RenvotiaDBCE.Open()
 
         QuerieDataReader = QuerieSQLCostCE.ExecuteReader
 
@@ -426,7 +426,7 @@ Public Class F_Config
             End Select
         End While
         QuerieDataReader.Close()
-        QuerieDBCE.Close()
+        RenvotiaDBCE.Close()
         ShowWaitCursor(False)
     End Sub
 

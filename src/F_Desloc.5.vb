@@ -223,8 +223,8 @@ Partial Public Class F_Desloc
             Filtro = ""
             Pesquisar = 1
 
-            If QuerieDBCE.State = ConnectionState.Closed Then
-                QuerieDBCE.Open()
+            If RenvotiaDBCE.State = ConnectionState.Closed Then
+                RenvotiaDBCE.Open()
             End If
 
             'Define SelectCommand
@@ -240,14 +240,14 @@ Partial Public Class F_Desloc
         End If
 
         Try
-            Dim cmdProc As New SqlCeCommand("", QuerieDBCE)
+            Dim cmdProc As New SqlCeCommand("", RenvotiaDBCE)
 
             'Define SelectCommand
             cmdProc.CommandText = "SELECT COUNT(1) FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' AND " & Mid(sblQuerie.ToString, 1, sblQuerie.Length - 4)
 
 
-            If QuerieDBCE.State = ConnectionState.Closed Then
-                QuerieDBCE.Open()
+            If RenvotiaDBCE.State = ConnectionState.Closed Then
+                RenvotiaDBCE.Open()
             End If
 
             'Numero de registos correspondentes à pesquisa
@@ -257,8 +257,8 @@ Partial Public Class F_Desloc
                     bt_Cancelar_Click(Nothing, Nothing)
                 Else
 
-                    If QuerieDBCE.State = ConnectionState.Closed Then
-                        QuerieDBCE.Open()
+                    If RenvotiaDBCE.State = ConnectionState.Closed Then
+                        RenvotiaDBCE.Open()
                     End If
 
                     'Define SelectCommand
@@ -299,7 +299,7 @@ Partial Public Class F_Desloc
         Finally
 
             ' Closed in every case, including after an error.
-            QuerieDBCE.Close()
+            RenvotiaDBCE.Close()
 
             ' Cleared after any search so that filling the search fields is not taken as an
             ' unsaved edit.
@@ -333,7 +333,7 @@ Partial Public Class F_Desloc
             End If
 
 
-            Adp_Grid = New SqlCeDataAdapter("SELECT CONVERT(nvarchar(12), de_DataIni, 3) AS " & LoadResGeral.GetString(AppIdioma & "_Data").ToString & ", de_Viagem AS " & LoadResGlobal.GetString(AppIdioma & "_Viagem").ToString & Campos & ", CONVERT(nvarchar(12), de_horasIni, 108) AS " & LoadResLocal.GetString(AppIdioma & "_Hora").ToString & ", COALESCE (de_Obs, ' ') AS " & LoadResGeral.GetString(AppIdioma & "_Nota").ToString & " FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'" & Filtro & " " & MainTableSort, QuerieDBCE)
+            Adp_Grid = New SqlCeDataAdapter("SELECT CONVERT(nvarchar(12), de_DataIni, 3) AS " & LoadResGeral.GetString(AppIdioma & "_Data").ToString & ", de_Viagem AS " & LoadResGlobal.GetString(AppIdioma & "_Viagem").ToString & Campos & ", CONVERT(nvarchar(12), de_horasIni, 108) AS " & LoadResLocal.GetString(AppIdioma & "_Hora").ToString & ", COALESCE (de_Obs, ' ') AS " & LoadResGeral.GetString(AppIdioma & "_Nota").ToString & " FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'" & Filtro & " " & MainTableSort, RenvotiaDBCE)
 
             Dt_Grid.Clear()
             Adp_Grid.Fill(Dt_Grid)
@@ -347,7 +347,7 @@ Partial Public Class F_Desloc
             MsgBox(Err.Number & " - " & ex.Message, MsgBoxStyle.Critical)
         Finally
 
-            QuerieDBCE.Close()
+            RenvotiaDBCE.Close()
 
         End Try
 
@@ -394,11 +394,11 @@ Partial Public Class F_Desloc
 
             'Escreve informação do veículo carregado
 
-            Dim cmdProc As New SqlCeCommand("", QuerieDBCE)
+            Dim cmdProc As New SqlCeCommand("", RenvotiaDBCE)
             Dim rdr As SqlCeDataReader
 
-            If QuerieDBCE.State = ConnectionState.Closed Then
-                QuerieDBCE.Open()
+            If RenvotiaDBCE.State = ConnectionState.Closed Then
+                RenvotiaDBCE.Open()
             End If
 
             Dim str_Procura As String
@@ -420,18 +420,18 @@ Partial Public Class F_Desloc
             End While
             rdr.Close()
 
-            QuerieDBCE.Close()
+            RenvotiaDBCE.Close()
 
 
             Try
 
-                If QuerieDBCE.State = ConnectionState.Closed Then
-                    QuerieDBCE.Open()
+                If RenvotiaDBCE.State = ConnectionState.Closed Then
+                    RenvotiaDBCE.Open()
                 End If
 
                 'Numero de registos correspondentes à pesquisa
                 'Define SelectCommand
-                Adp_Main.SelectCommand = New SqlCeCommand("SELECT COUNT(1) FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'", QuerieDBCE)
+                Adp_Main.SelectCommand = New SqlCeCommand("SELECT COUNT(1) FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'", RenvotiaDBCE)
 
                 ' The count comes back as an object and is read through its text form.
                 Dim cmdCount As String = Adp_Main.SelectCommand.ExecuteScalar.ToString
@@ -444,7 +444,7 @@ Partial Public Class F_Desloc
 
                     If MsgBox(SubstituirTexto(LoadResGeral.GetString(AppIdioma & "_Zero"), Me.Text), MsgBoxStyle.YesNo + MsgBoxStyle.Question) = MsgBoxResult.No Then
                         'Fechar a ligação à base de dados
-                        QuerieDBCE.Close()
+                        RenvotiaDBCE.Close()
 
                         bt_Pesquisar.Visible = False
                         cmb_Veiculo.SelectedIndex = -1
@@ -458,7 +458,7 @@ Partial Public Class F_Desloc
                     Dt_Main.Clear()
 
                     'Prepara o dadapter para receber dados
-                    Adp_Main.SelectCommand = New SqlCeCommand("SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort, QuerieDBCE)
+                    Adp_Main.SelectCommand = New SqlCeCommand("SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort, RenvotiaDBCE)
 
                     ' The command builder derives insert, update and delete commands from this
                     ' select, so the select must return the key column.
@@ -477,7 +477,7 @@ Partial Public Class F_Desloc
                     pnl_Alteravel.Enabled = True
 
                     'Fechar a ligação à base de dados
-                    QuerieDBCE.Close()
+                    RenvotiaDBCE.Close()
 
                     If ModoGrid Then
                         pic_Grelha_Click(Nothing, Nothing)
@@ -492,7 +492,7 @@ Partial Public Class F_Desloc
                     Dt_Main.Clear()
 
                     'Prepara o dadapter para receber dados
-                    Adp_Main.SelectCommand = New SqlCeCommand("SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort, QuerieDBCE)
+                    Adp_Main.SelectCommand = New SqlCeCommand("SELECT * FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "' " & MainTableSort, RenvotiaDBCE)
 
                     Bldr_Main = New SqlCeCommandBuilder(Adp_Main)
 
@@ -526,7 +526,7 @@ Partial Public Class F_Desloc
                 MsgBox(Err.Number & " - " & ex.Message, MsgBoxStyle.Critical)
             Finally
 
-                QuerieDBCE.Close()
+                RenvotiaDBCE.Close()
 
             End Try
 

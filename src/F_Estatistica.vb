@@ -68,10 +68,10 @@ Public Class F_Estatistica
             ShowWaitCursor(True)
             ve_CodA = CType(cmb_Veiculo.Items.Item(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString
             Dim dr As SqlServerCe.SqlCeDataReader
-            Dim cmd As New SqlServerCe.SqlCeCommand("", QuerieDBCE)
+            Dim cmd As New SqlServerCe.SqlCeCommand("", RenvotiaDBCE)
             cmd.Parameters.AddWithValue("@ve_Cod", ve_CodA)
             Try
-                If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
+                If RenvotiaDBCE.State = ConnectionState.Closed Then RenvotiaDBCE.Open()
                 cmd.CommandText = "SELECT ve_Marca + ' ' + ve_Modelo AS Carro FROM Veiculos WHERE Veiculos.del=0 AND ve_cod = @ve_Cod"
                 lbl_Veiculo.Text = cmd.ExecuteScalar
                 cmd.CommandText = "SELECT COUNT(1) FROM Abastecimentos WHERE del=0 AND ab_Veiculo = @ve_Cod"
@@ -167,7 +167,7 @@ Public Class F_Estatistica
                 MsgBox(CStr(Err.Number) & " - " & ex.Message, MsgBoxStyle.Critical)
             Finally
                 ' Runs on every path; the connection is reopened on the next selection.
-                QuerieDBCE.Close()
+                RenvotiaDBCE.Close()
             End Try
 
         End If

@@ -512,7 +512,7 @@ Public Class F_Export
 
         blnFirstTime = False
 
-        strConstring = M_Principal.QuerieDBCE.ConnectionString
+        strConstring = M_Principal.RenvotiaDBCE.ConnectionString
         strPassword = "Password = "
 
         ConexaoDB_CE = New SqlCeConnection(strConstring & strPassword & M_FuncoesGerais.EncDec("", -1).Trim)
@@ -524,13 +524,13 @@ Public Class F_Export
             lbl_Info.Text = vbNewLine & vbNewLine & LoadResLocal.GetString(M_Principal.AppIdioma & "_Exportar") & " " & FileName & " ..."
             Refresh()
 
-            cmb_CE_Aux = New SqlCeCommand(strSelectCount, M_Principal.QuerieDBCE)
+            cmb_CE_Aux = New SqlCeCommand(strSelectCount, M_Principal.RenvotiaDBCE)
 
-            If M_Principal.QuerieDBCE.State = ConnectionState.Closed Then M_Principal.QuerieDBCE.Open()
+            If M_Principal.RenvotiaDBCE.State = ConnectionState.Closed Then M_Principal.RenvotiaDBCE.Open()
 
             intTotal = CType(cmb_CE_Aux.ExecuteScalar, Integer)
 
-            M_Principal.QuerieDBCE.Close()
+            M_Principal.RenvotiaDBCE.Close()
 
             If File.Exists(OpenNETCF.WinAPI.Core.GetSystemFolderPath(OpenNETCF.WinAPI.Core.SystemFolders.Personal) & "\" & FileName & strData & strFormato) Then
                 File.Delete(OpenNETCF.WinAPI.Core.GetSystemFolderPath(OpenNETCF.WinAPI.Core.SystemFolders.Personal) & "\" & FileName & strData & strFormato)

@@ -43,10 +43,10 @@ Public Class F_Idiomas
 
             Try
 
-                If M_Principal.QuerieDBCE.State = ConnectionState.Closed Then M_Principal.QuerieDBCE.Open()
+                If M_Principal.RenvotiaDBCE.State = ConnectionState.Closed Then M_Principal.RenvotiaDBCE.Open()
                 ' There is no WHERE clause, so every App_Config row gets the new language and
                 ' upd=1.
-                Using cmd As New System.Data.SqlServerCe.SqlCeCommand("UPDATE App_Config SET AppCon_Idioma= @idioma, upd=1", M_Principal.QuerieDBCE)
+                Using cmd As New System.Data.SqlServerCe.SqlCeCommand("UPDATE App_Config SET AppCon_Idioma= @idioma, upd=1", M_Principal.RenvotiaDBCE)
                     cmd.Parameters.AddWithValue("@idioma", M_Principal.AppIdioma)
                     cmd.ExecuteNonQuery()
                 End Using
@@ -67,7 +67,7 @@ Public Class F_Idiomas
             Finally
                 ' This runs on every path and closes the shared connection even if it was already
                 ' open.
-                M_Principal.QuerieDBCE.Close()
+                M_Principal.RenvotiaDBCE.Close()
                 M_FuncoesGerais.ShowWaitCursor(False)
             End Try
 

@@ -3,8 +3,7 @@ Imports system.Data.SqlServerCe
 Imports system.Data.SqlClient
 
 Module M_Principal
-    Public QuerieDBCE As New SqlCeConnection("data source = " & GetAppPath() & BDNome & "; Password = " & EncDec("", -1).Trim)
-    Public RenvotiaDBCE As SqlCeConnection = QuerieDBCE
+    Public RenvotiaDBCE As New SqlCeConnection("data source = " & GetAppPath() & BDNome & "; Password = " & EncDec("", -1).Trim)
     Public QuerieEngCE As SqlCeEngine
     Public RenvotiaDB As SqlConnection
     Public SyncOrder As Short = 0
@@ -43,9 +42,9 @@ Module M_Principal
                 End If
                 QuerieEngCE = New SqlCeEngine("data source = " & GetAppPath() & BDNome & "; Password = " & EncDec("", -1).Trim)
                 QuerieEngCE.CreateDatabase()
-                QuerieDBCE.Open()
+                RenvotiaDBCE.Open()
                 Dim CmdAux As New SqlCeCommand
-                CmdAux.Connection = QuerieDBCE
+                CmdAux.Connection = RenvotiaDBCE
                 CmdAux.CommandText = "CREATE TABLE App_Config (AppCon_KmMil bit NOT NULL, AppCon_LitGal bit NOT NULL, " & _
                                      "AppCon_Idioma national character varying (3) NOT NULL DEFAULT 'en', " & _
                                      "AppCon_Moeda national character varying (4) NOT NULL DEFAULT '€', " & _
@@ -138,7 +137,7 @@ Module M_Principal
                                     "DEFAULT Newid(), " & _
                                     "act_Data datetime NULL, act_LastPub int NULL DEFAULT 0)"
                 CmdAux.ExecuteNonQuery()
-                QuerieDBCE.Close()
+                RenvotiaDBCE.Close()
             Else
                 Dim Fileinfo As New System.IO.FileInfo(GetAppPath() & BDNome)
                 Fileinfo.Attributes = IO.FileAttributes.Normal
@@ -158,25 +157,25 @@ Module M_Principal
     End Function
     Public Function VerConfig() As Boolean
         Try
-            If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
+            If RenvotiaDBCE.State = ConnectionState.Closed Then RenvotiaDBCE.Open()
             Dim CmdAux3 As SqlCeCommand
             Dim DtReaderApp As SqlCeDataReader, CmdAuxApp As New SqlCeCommand
-            CmdAuxApp.Connection = QuerieDBCE
-            CmdAux3 = New SqlCeCommand("Select * from App_Config", QuerieDBCE)
+            CmdAuxApp.Connection = RenvotiaDBCE
+            CmdAux3 = New SqlCeCommand("Select * from App_Config", RenvotiaDBCE)
             DtReaderApp = CmdAux3.ExecuteReader
             If DtReaderApp.Read Then
                 App_Km = CBool(DtReaderApp.Item("AppCon_KmMil"))
                 App_Ltr = CBool(DtReaderApp.Item("AppCon_LitGal"))
                 AppIdioma = DtReaderApp.Item("AppCon_Idioma").ToString
                 DtReaderApp.Close()
-                QuerieDBCE.Close()
+                RenvotiaDBCE.Close()
                 CmdAux3 = Nothing
                 DtReaderApp = Nothing
                 VerConfig = True
             Else
                 DtReaderApp.Close()
-                QuerieDBCE.Close()
-                QuerieDBCE.Open()
+                RenvotiaDBCE.Close()
+                RenvotiaDBCE.Open()
                 If AppIdioma = "" Then AppIdioma = "en"
                 CmdAuxApp.CommandText = "INSERT INTO App_Config (AppCon_KmMil, AppCon_LitGal, AppCon_Idioma) " & _
                                      "VALUES (1,1,@Idioma)"
@@ -199,15 +198,15 @@ Module M_Principal
             MsgBox(Err.Description, MsgBoxStyle.Critical)
             Return False
         Finally
-            QuerieDBCE.Close()
+            RenvotiaDBCE.Close()
         End Try
     End Function
     Public Function InfoDefault() As Boolean
         Try
             Dim CmdAux As SqlCeCommand
-            If QuerieDBCE.State = ConnectionState.Closed Then QuerieDBCE.Open()
+            If RenvotiaDBCE.State = ConnectionState.Closed Then RenvotiaDBCE.Open()
             CmdAux = New SqlCeCommand
-            CmdAux.Connection = QuerieDBCE
+            CmdAux.Connection = RenvotiaDBCE
             CmdAux.CommandText = "INSERT INTO Aux_Combustivel (AuxComb_Cod, AuxComb_CustoL, AuxComb_CustoG, AuxComb_Res) " & _
                                  "VALUES ('B6A1D28D-155D-41DB-9FB6-83496F0CBDBA', 0.99, 0.02, 0)"
             CmdAux.ExecuteNonQuery()
