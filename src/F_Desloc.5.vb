@@ -1,7 +1,5 @@
 Imports System.Data.SqlServerCe
-Imports QuerieNETCF
 Imports System.Data
-Imports QuerieNETCF_Objs
 Imports System.Drawing
 Imports System.Text
 

@@ -2,7 +2,6 @@ Option Strict On
 Option Explicit On
 
 Imports System.Windows.forms
-Imports QuerieNETCF
 Imports System.Drawing
 Imports System.Data.SqlClient
 Imports System.ComponentModel

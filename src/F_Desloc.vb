@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports KilometerPPC.Funcoes_F_Desloc
 Imports System.Data.SqlServerCe
 Imports System.Security.Cryptography
 Partial Public Class F_Desloc

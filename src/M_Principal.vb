@@ -1,4 +1,3 @@
-Imports QuerieNETCF
 Imports system.Data.SqlServerCe
 Imports system.Data.SqlClient
 
