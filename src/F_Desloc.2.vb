@@ -1,14 +1,6 @@
 Partial Public Class F_Desloc
     Inherits System.Windows.Forms.Form
 
-#Region "Código Gerado Pelo Windows Form Designer"
-
-
-#End Region
-
-#Region "Dimensionamento de Variaveis"
-#End Region
-
 #Region "Form_Load"
     Private Sub Form_Load(ByVal sender As Object, _
                           ByVal e As System.EventArgs) Handles MyBase.Load

@@ -1,16 +1,6 @@
 Partial Public Class F_Desloc
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-#End Region
-
-    'Variável que controla a alteração da informação actual
-    'se False, permite a alteração, se True avisa que precisa guardar
-    'Informação sobre qual o registo que está a ser mostrado
-
-    'Esta data table está apenas relacionada com a Grid
-
 #Region "Funções Auxiliares"
 
 #Region "Manuseamento Information"

@@ -1,9 +1,6 @@
 Partial Public Class F_Desloc
     Inherits System.Windows.Forms.Form
 
-    'Variáve
-    'DB TableS
-
     ''' <summary>
     ''' Grava Informação
     ''' </summary>
@@ -25,7 +22,6 @@ Partial Public Class F_Desloc
             txbrem = M_FuncoesGerais.GetPureValue(txb_FimKm.Text)
             Dim txbrem2 As Double
             txbrem2 = M_FuncoesGerais.GetPureValue(txb_IniKm.Text)
-            '//DateLess!
             If txbrem < txbrem2 Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
                 Call MsgBox(LoadResLocal.GetString(AppIdioma + "_OdomDif"), 48)
@@ -37,7 +33,6 @@ Partial Public Class F_Desloc
                 Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DataSup"), 48)
                 Return True
             End If
-            '//DateLess End!
             Dim DataIni As Date = dtp_DataIni.Value.Date & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraIni.Text, "0") & _
             ":" & M_FuncoesGerais.CEmpty(UpDown_MinIni.Text, "0") & ":00")
             ' A blank end time counts as 23:59 and a blank start as 00:00, so both blank on the
@@ -50,9 +45,7 @@ Partial Public Class F_Desloc
                 Return True
             End If
 
-            '//Changing Odometer
-
-            Dim UpdCmd As New SqlServerCe.SqlCeCommand       'Variável de Attua
+            Dim UpdCmd As New SqlServerCe.SqlCeCommand
             UpdCmd.Connection = RenvotiaDBCE
             If RenvotiaDBCE.State = ConnectionState.Closed Then
                 RenvotiaDBCE.Open()
@@ -92,7 +85,6 @@ Partial Public Class F_Desloc
                 ' against the new value.
                 Odometro = txb_FimKm.Text
             End If
-            '//End of Odometer Check
 
             Call M_FuncoesGerais.ShowWaitCursor(True)
             '-----------Obtenção do novo Codigo----------------{}------------

@@ -50,8 +50,6 @@ Partial Public Class F_Desloc
 
         ConfigToolbar()
 
-        'INICIO
-
         dtp_DataIni = New RenvotiaCF_Objs.Renvotia_DTPicker.Q_DateTimePicker
 
         ' InitializeComponent must run first, because the picker copies the designer label's
@@ -111,10 +109,13 @@ Partial Public Class F_Desloc
     ''' </summary>
     Private MainTableSort As String = "ORDER BY de_DataIni DESC"
 
+    'Variável que controla a alteração da informação actual
+    'se False, permite a alteração, se True avisa que precisa guardar
     Private InfoAlt As Boolean = False
 
     Private RegNovo As Boolean = False
 
+    'Informação sobre qual o registo que está a ser mostrado
     Private RegNum As Integer = 0
 
     Private Dt_Main As New DataTable
@@ -129,6 +130,7 @@ Partial Public Class F_Desloc
 
     Private strAdp_Main As String
 
+    'Esta data table está apenas relacionada com a Grid
     ''' <summary>
     ''' The grid view has its own table and adapter, separate from Dt_Main, so filling the grid does
     ''' not replace the record being edited.
