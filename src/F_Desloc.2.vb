@@ -294,13 +294,13 @@ Partial Public Class F_Desloc
             RenvotiaDBCE.Open()
 
             'Apagar Registo Tabela
-            Dim Adp_Del As New SqlServerCe.SqlCeCommand( _
+            Dim DelCmd As New SqlServerCe.SqlCeCommand( _
                            "Update Deslocacoes SET " & _
                            "del=1, upd=0, ins=0 WHERE de_Cod = ?", RenvotiaDBCE)
-            Adp_Del.Parameters.Add(New SqlServerCe.SqlCeParameter("de_Cod", _
+            DelCmd.Parameters.Add(New SqlServerCe.SqlCeParameter("de_Cod", _
                            Dt_Main.Rows(RegNum).Item(MainTableKeys)))
 
-            Adp_Del.ExecuteNonQuery()
+            DelCmd.ExecuteNonQuery()
 
 
             ' Both tables are refilled from their adapters after the update, so the row count and

@@ -173,18 +173,18 @@ Partial Public Class F_Desloc
             Adp_Grid.Fill(Dt_Grid)
             Try
                 ' The saved row, new or edited, is found again, as its date may have moved it.
-                Dim LocalInterval As Integer
-                Dim FindStr As Object() = New Object(1) {Format(dtp_DataIni.Value, "MM-dd-yyyy"), NovoCodigo}
-                ' Find needs the view sorted on the same columns as FindStr, date first and
+                Dim IndiceVista As Integer
+                Dim ChaveProcura As Object() = New Object(1) {Format(dtp_DataIni.Value, "MM-dd-yyyy"), NovoCodigo}
+                ' Find needs the view sorted on the same columns as ChaveProcura, date first and
                 ' key last, so "ORDER BY " and "DESC" are stripped from MainTableSort and the
                 ' key is added.
                 Dt_Main.DefaultView.Sort = Replace(Replace(MainTableSort, "ORDER BY ", ""), "DESC", "") & ", " & MainTableKeys
-                LocalInterval = Dt_Main.DefaultView.Find(FindStr)
+                IndiceVista = Dt_Main.DefaultView.Find(ChaveProcura)
                 ' The view's index is mapped back to the row's place in Dt_Main, which is
                 ' sorted the other way. When the row is not found, RegNum keeps its old
                 ' position; any error in this lookup is ignored.
-                If LocalInterval <> -1 Then
-                    RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(LocalInterval).Row)
+                If IndiceVista <> -1 Then
+                    RegNum = Dt_Main.Rows.IndexOf(Dt_Main.DefaultView(IndiceVista).Row)
                 End If
             Catch ex As Exception
 
@@ -210,40 +210,40 @@ Partial Public Class F_Desloc
 
     Private Function Validar() As Boolean
         Dim Res As String = ""
-        Dim Cmploc As Boolean
+        Dim FaltaCampo As Boolean
         If txb_Viagem.Text.Trim = "" Then
             Res += M_Principal.LoadResGlobal.GetString(AppIdioma + "_Viagem") & ", "
-            Cmploc = True
+            FaltaCampo = True
             txb_Viagem.Focus()
         End If
         If dtp_DataIni.Value.ToString = "" Then
             Res += M_Principal.LoadResGlobal.GetString(AppIdioma + "_ValDataIni") & ", "
-            Cmploc = True
+            FaltaCampo = True
         End If
         If dtp_DataFim.Value.ToString = "" Then
             Res += M_Principal.LoadResGlobal.GetString(AppIdioma + "_ValDataFim") & ", "
-            Cmploc = True
+            FaltaCampo = True
         End If
         If txb_IniKm.Text.Trim = "" Then
             Res += LoadResLocal.GetString(AppIdioma + "_OdomIni") & ", "
-            Cmploc = True
+            FaltaCampo = True
             txb_IniKm.Focus()
         End If
         If txb_FimKm.Text.Trim = "" Then
             Res += LoadResLocal.GetString(AppIdioma + "_OdomFim") & ", "
-            Cmploc = True
+            FaltaCampo = True
             txb_FimKm.Focus()
         End If
         ' Drops the trailing ", " left by the last name added, e.g. "A, B, " becomes "A, B".
         If Len(Res) > 0 Then Res = Mid(Res, 1, Len(Res) - 2)
-        If Cmploc Then
+        If FaltaCampo Then
             Call Beep()
             Call Beep()
             Call MsgBox(M_Principal.LoadResGlobal.GetString(AppIdioma + "_Obrig") & vbCrLf & Res, 64)
         End If
         ' True means at least one field is missing; the last missing field in check order keeps
         ' the focus.
-        Validar = Cmploc
+        Validar = FaltaCampo
     End Function
 
 End Class

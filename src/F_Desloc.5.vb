@@ -575,7 +575,7 @@ Partial Public Class F_Desloc
 
     End Sub
 
-    Private Sub UpDown_HoraFim_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UpDown_HoraIni.TextChanged, UpDown_HoraFim.TextChanged, UpDown_MinFim.TextChanged, UpDown_MinIni.TextChanged
+    Private Sub UpDown_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles UpDown_HoraIni.TextChanged, UpDown_HoraFim.TextChanged, UpDown_MinFim.TextChanged, UpDown_MinIni.TextChanged
         If EmPesq Then Exit Sub
 
         If Not (InfoAlt) Then

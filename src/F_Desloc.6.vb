@@ -10,7 +10,7 @@ Partial Public Class F_Desloc
     Inherits System.Windows.Forms.Form
 
     Private Sub txb_NotDecMax2_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        Dim TebSender As TextBox = CType(sender, TextBox)
+        Dim txb_Obj As TextBox = CType(sender, TextBox)
         ' Same digit, backspace and two-character rules as the up-down key handler, with the same
         ' change tracking afterwards.
         If (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) And Asc(e.KeyChar) <> 8 Then
@@ -18,7 +18,7 @@ Partial Public Class F_Desloc
             e.Handled = True
             Exit Sub
         End If
-        If TebSender.Text.Length >= 2 And Asc(e.KeyChar) <> 8 Then
+        If txb_Obj.Text.Length >= 2 And Asc(e.KeyChar) <> 8 Then
             Beep()
             e.Handled = True
             Exit Sub
@@ -33,17 +33,17 @@ Partial Public Class F_Desloc
     End Sub
 
     Private Sub UpDown_Hora_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles UpDown_HoraIni.Validating, UpDown_HoraFim.Validating
-        Dim TebSender As NumericUpDown = CType(sender, NumericUpDown)
+        Dim UpDown_Obj As NumericUpDown = CType(sender, NumericUpDown)
         ' An empty field is allowed and left as it is.
-        If TebSender.Text.Trim = "" Then Exit Sub
+        If UpDown_Obj.Text.Trim = "" Then Exit Sub
         Try
             ' An out-of-range hour is replaced with the current hour, and focus stays on the
             ' field. If CInt cannot convert the text, the empty Catch lets the field be left
             ' unchanged.
-            If CInt(TebSender.Text) < 0 OrElse CInt(TebSender.Text) > 23 Then
+            If CInt(UpDown_Obj.Text) < 0 OrElse CInt(UpDown_Obj.Text) > 23 Then
                 MsgBox(LoadResGlobal.GetString(AppIdioma & "_Hour"), MsgBoxStyle.Exclamation)
-                TebSender.Text = CStr(TimeOfDay.Hour)
-                TebSender.Focus()
+                UpDown_Obj.Text = CStr(TimeOfDay.Hour)
+                UpDown_Obj.Focus()
                 e.Cancel = True
             End If
         Catch ex As Exception
@@ -51,15 +51,15 @@ Partial Public Class F_Desloc
     End Sub
 
     Private Sub UpDown_Min_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles UpDown_MinFim.Validating, UpDown_MinIni.Validating
-        Dim TebSender As NumericUpDown = CType(sender, NumericUpDown)
-        If TebSender.Text.Trim = "" Then Exit Sub
+        Dim UpDown_Obj As NumericUpDown = CType(sender, NumericUpDown)
+        If UpDown_Obj.Text.Trim = "" Then Exit Sub
         Try
             ' Minutes must be 0-59. Otherwise the current minute is put in and focus is kept on
             ' the field. Non-numeric text is ignored by the Catch.
-            If CInt(TebSender.Text) < 0 OrElse CInt(TebSender.Text) > 59 Then
+            If CInt(UpDown_Obj.Text) < 0 OrElse CInt(UpDown_Obj.Text) > 59 Then
                 MsgBox(LoadResGlobal.GetString(AppIdioma & "_Minute"), MsgBoxStyle.Exclamation)
-                TebSender.Text = CStr(TimeOfDay.Minute)
-                TebSender.Focus()
+                UpDown_Obj.Text = CStr(TimeOfDay.Minute)
+                UpDown_Obj.Focus()
                 e.Cancel = True
             End If
         Catch ex As Exception
@@ -67,7 +67,7 @@ Partial Public Class F_Desloc
     End Sub
 
     Private Sub UpDown_NotDecMax2_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles UpDown_HoraIni.KeyPress, UpDown_HoraFim.KeyPress, UpDown_MinFim.KeyPress, UpDown_MinIni.KeyPress
-        Dim TebSender As NumericUpDown = CType(sender, NumericUpDown)
+        Dim UpDown_Obj As NumericUpDown = CType(sender, NumericUpDown)
         ' Only the digits 0-9 (ASCII 48-57) and backspace (8) get through. Any other key beeps and
         ' is discarded.
         If (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) And Asc(e.KeyChar) <> 8 Then
@@ -76,7 +76,7 @@ Partial Public Class F_Desloc
             Exit Sub
         End If
         ' Two characters at most: once two are present, only backspace is accepted.
-        If TebSender.Text.Length >= 2 And Asc(e.KeyChar) <> 8 Then
+        If UpDown_Obj.Text.Length >= 2 And Asc(e.KeyChar) <> 8 Then
             Beep()
             e.Handled = True
             Exit Sub
@@ -230,7 +230,7 @@ Partial Public Class F_Desloc
         End Select
     End Sub
 
-    Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
+    Private Sub dGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         ' The counter is one-based. Row index 0 of a 5-row table shows "1/5".
         dGrid.Select(dGrid.CurrentCell.RowNumber)
         If ModoGrid Then RegNum = dGrid.CurrentCell.RowNumber
