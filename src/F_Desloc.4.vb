@@ -18,11 +18,7 @@ Partial Public Class F_Desloc
             Dim MilesIni As Integer
             Dim MilesFim As Integer
 
-            Dim txbrem As Double
-            txbrem = M_FuncoesGerais.GetPureValue(txb_FimKm.Text)
-            Dim txbrem2 As Double
-            txbrem2 = M_FuncoesGerais.GetPureValue(txb_IniKm.Text)
-            If txbrem < txbrem2 Then
+            If M_FuncoesGerais.GetPureValue(txb_FimKm.Text) < M_FuncoesGerais.GetPureValue(txb_IniKm.Text) Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
                 Call MsgBox(LoadResLocal.GetString(AppIdioma + "_OdomDif"), 48)
                 Return True
@@ -51,13 +47,9 @@ Partial Public Class F_Desloc
                 RenvotiaDBCE.Open()
             End If
 
-            Dim FimDouble As Double
-            Dim OdoDouble As Double
-            FimDouble = M_FuncoesGerais.GetPureValue(txb_FimKm.Text.Trim)     'Checking Veiculos Odometer
-            OdoDouble = M_FuncoesGerais.GetPureValue(Odometro)
             ' An end reading below the vehicle's odometer needs a Yes to go on and leaves the
             ' odometer as it is; No ends the save, returning True (nothing saved).
-            If FimDouble < OdoDouble Then
+            If M_FuncoesGerais.GetPureValue(txb_FimKm.Text.Trim) < M_FuncoesGerais.GetPureValue(Odometro) Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
                 ' 52 asks Yes/No with an exclamation icon; 48 alone shows only the exclamation
                 ' icon.

@@ -325,13 +325,13 @@ Partial Public Class F_Desloc
             'Nome do Odometro
             If App_Km Then
                 ' Campos starts as Nothing, which concatenates as an empty string.
-                Campos = Campos & ", ROUND(de_KmFim, 0) AS " & LoadResLocal.GetString(AppIdioma & "_OdomGrid").ToString
+                Campos = Campos & ", ROUND(de_KmFim, 0) AS " & LoadResLocal.GetString(AppIdioma & "_OdomGrid")
             Else
-                Campos = Campos & ", ROUND(de_MilesFim, 0) AS " & LoadResLocal.GetString(AppIdioma & "_OdomGrid").ToString
+                Campos = Campos & ", ROUND(de_MilesFim, 0) AS " & LoadResLocal.GetString(AppIdioma & "_OdomGrid")
             End If
 
 
-            Adp_Grid = New SqlCeDataAdapter("SELECT CONVERT(nvarchar(12), de_DataIni, 3) AS " & LoadResGeral.GetString(AppIdioma & "_Data").ToString & ", de_Viagem AS " & LoadResGlobal.GetString(AppIdioma & "_Viagem").ToString & Campos & ", CONVERT(nvarchar(12), de_horasIni, 108) AS " & LoadResLocal.GetString(AppIdioma & "_Hora").ToString & ", COALESCE (de_Obs, ' ') AS " & LoadResGeral.GetString(AppIdioma & "_Nota").ToString & " FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'" & Filtro & " " & MainTableSort, RenvotiaDBCE)
+            Adp_Grid = New SqlCeDataAdapter("SELECT CONVERT(nvarchar(12), de_DataIni, 3) AS " & LoadResGeral.GetString(AppIdioma & "_Data") & ", de_Viagem AS " & LoadResGlobal.GetString(AppIdioma & "_Viagem") & Campos & ", CONVERT(nvarchar(12), de_horasIni, 108) AS " & LoadResLocal.GetString(AppIdioma & "_Hora") & ", COALESCE (de_Obs, ' ') AS " & LoadResGeral.GetString(AppIdioma & "_Nota") & " FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'" & Filtro & " " & MainTableSort, RenvotiaDBCE)
 
             Dt_Grid.Clear()
             Adp_Grid.Fill(Dt_Grid)
@@ -399,11 +399,7 @@ Partial Public Class F_Desloc
                 RenvotiaDBCE.Open()
             End If
 
-            Dim str_Procura As String
-
-            str_Procura = "SELECT ve_Marca + ' ' + ve_Modelo AS Carro, ve_Km, ve_Miles FROM Veiculos WHERE Veiculos.del=0 AND ve_cod ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'"
-
-            cmdProc.CommandText = str_Procura
+            cmdProc.CommandText = "SELECT ve_Marca + ' ' + ve_Modelo AS Carro, ve_Km, ve_Miles FROM Veiculos WHERE Veiculos.del=0 AND ve_cod ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'"
 
             rdr = cmdProc.ExecuteReader
 
@@ -432,10 +428,9 @@ Partial Public Class F_Desloc
                 Adp_Main.SelectCommand = New SqlCeCommand("SELECT COUNT(1) FROM Deslocacoes WHERE del=0 AND de_Veiculo ='" & CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), C_CombosGUID).Codigo.ToString & "'", RenvotiaDBCE)
 
                 ' The count comes back as an object and is read through its text form.
-                Dim cmdCount As String = Adp_Main.SelectCommand.ExecuteScalar.ToString
                 ' The vehicle has no trips yet, so the user chooses between leaving it and
                 ' starting a first trip.
-                If GetPureValue(cmdCount) <= 0 Then
+                If GetPureValue(Adp_Main.SelectCommand.ExecuteScalar.ToString) <= 0 Then
 
 
                     ShowWaitCursor(False)
