@@ -20,13 +20,13 @@ Partial Public Class F_Desloc
 
             If M_FuncoesGerais.GetPureValue(txb_FimKm.Text) < M_FuncoesGerais.GetPureValue(txb_IniKm.Text) Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
-                Call MsgBox(LoadResLocal.GetString(AppIdioma + "_OdomDif"), 48)
+                Call MsgBox(LoadResLocal.GetString(AppIdioma + "_OdomDif"), MsgBoxStyle.Exclamation)
                 Return True
             End If
             ''Datas superiores as da machine
             If dtp_DataIni.Value.Date > Today Or dtp_DataFim.Value.Date > Today Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
-                Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DataSup"), 48)
+                Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DataSup"), MsgBoxStyle.Exclamation)
                 Return True
             End If
             Dim DataIni As Date = dtp_DataIni.Value.Date & " " & CDate(M_FuncoesGerais.CEmpty(UpDown_HoraIni.Text, "0") & _
@@ -37,7 +37,7 @@ Partial Public Class F_Desloc
             ":" & M_FuncoesGerais.CEmpty(UpDown_MinFim.Text, "59") & ":00")
             If DataIni > DataFim Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
-                Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DtDesloc"), 48)
+                Call MsgBox(LoadResGlobal.GetString(AppIdioma + "_DtDesloc"), MsgBoxStyle.Exclamation)
                 Return True
             End If
 
@@ -51,9 +51,7 @@ Partial Public Class F_Desloc
             ' odometer as it is; No ends the save, returning True (nothing saved).
             If M_FuncoesGerais.GetPureValue(txb_FimKm.Text.Trim) < M_FuncoesGerais.GetPureValue(Odometro) Then
                 Call M_FuncoesGerais.ShowWaitCursor(False)
-                ' 52 asks Yes/No with an exclamation icon; 48 alone shows only the exclamation
-                ' icon.
-                If MsgBox(M_FuncoesGerais.SubstituirTexto(LoadResGlobal.GetString(AppIdioma + "_OdomInferior"), vbCrLf), 52) = MsgBoxResult.Yes Then
+                If MsgBox(M_FuncoesGerais.SubstituirTexto(LoadResGlobal.GetString(AppIdioma + "_OdomInferior"), vbCrLf), MsgBoxStyle.YesNo + MsgBoxStyle.Exclamation) = MsgBoxResult.Yes Then
                 Else
                     Return True
 
@@ -231,7 +229,7 @@ Partial Public Class F_Desloc
         If FaltaCampo Then
             Call Beep()
             Call Beep()
-            Call MsgBox(M_Principal.LoadResGlobal.GetString(AppIdioma + "_Obrig") & vbCrLf & Res, 64)
+            Call MsgBox(M_Principal.LoadResGlobal.GetString(AppIdioma + "_Obrig") & vbCrLf & Res, MsgBoxStyle.Information)
         End If
         ' True means at least one field is missing; the last missing field in check order keeps
         ' the focus.
