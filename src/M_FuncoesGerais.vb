@@ -291,8 +291,7 @@ Module M_FuncoesGerais
             iCurID = 0
         End If
 
-        Dim i As Int32
-        i = SetCursor(iCurID)
+        SetCursor(iCurID)
 
     End Sub
 
@@ -367,8 +366,7 @@ Module M_FuncoesGerais
     End Function
 
     Public Function String2Guid(ByVal Texto As String) As Guid
-        Dim g As New Guid(Texto)
-        Return g
+        Return New Guid(Texto)
     End Function
 
     Public Function GetRealString(ByRef Texto As String) As String
