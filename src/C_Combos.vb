@@ -32,7 +32,7 @@ Public Class C_CombosString
 End Class
 
 ' Valores de AuxComb_Res na tabela Aux_Combustivel
-Public Enum Aux_Combustivei As Short
+Public Enum Aux_Combustiveis As Short
     Super = 0
     c95 = 1
     c98 = 2

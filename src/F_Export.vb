@@ -567,15 +567,15 @@ Public Class F_Export
                         Else
                             If InStr(UCase(Resultado_CE.GetDataTypeName(intCol)), "UNIQUE") <> 0 Then
                                 Select Case CInt(Resultado_CE("AuxComb_Res"))
-                                    Case Aux_Combustivei.Super
+                                    Case Aux_Combustiveis.Super
                                         strLinha = strLinha & M_Principal.LoadResGlobal.GetString(M_Principal.AppIdioma & "_Super") & strSeparador
-                                    Case Aux_Combustivei.c95
+                                    Case Aux_Combustiveis.c95
                                         strLinha = strLinha & M_Principal.LoadResGlobal.GetString(M_Principal.AppIdioma & "_95") & strSeparador
-                                    Case Aux_Combustivei.c98
+                                    Case Aux_Combustiveis.c98
                                         strLinha = strLinha & M_Principal.LoadResGlobal.GetString(M_Principal.AppIdioma & "_98") & strSeparador
-                                    Case Aux_Combustivei.Gasoleo
+                                    Case Aux_Combustiveis.Gasoleo
                                         strLinha = strLinha & M_Principal.LoadResGlobal.GetString(M_Principal.AppIdioma & "_Gasoleo") & strSeparador
-                                    Case Aux_Combustivei.GPL
+                                    Case Aux_Combustiveis.GPL
                                         strLinha = strLinha & M_Principal.LoadResGlobal.GetString(M_Principal.AppIdioma & "_GPL") & strSeparador
                                 End Select
                             Else

@@ -9,7 +9,7 @@ Public Class ConfigTests
         Return Application.OpenForms.OfType(Of F_Config)().Last()
     End Function
 
-    Private Function Preco(ByVal Coluna As String, ByVal Combustivel As Aux_Combustivei) As Single
+    Private Function Preco(ByVal Coluna As String, ByVal Combustivel As Aux_Combustiveis) As Single
         Return CSng(Escalar("SELECT " & Coluna & " FROM Aux_Combustivel WHERE AuxComb_Res = ?", CShort(Combustivel)))
     End Function
 
@@ -28,8 +28,8 @@ Public Class ConfigTests
         Assert.True(VerConfig())
         Assert.False(App_Km)
         Assert.False(App_Ltr)
-        Assert.Equal(1.5!, Preco("AuxComb_CustoL", Aux_Combustivei.c95))
-        Assert.Equal(CDbl(Conversoes(4, 1.5)), CDbl(Preco("AuxComb_CustoG", Aux_Combustivei.c95)), 5)
+        Assert.Equal(1.5!, Preco("AuxComb_CustoL", Aux_Combustiveis.c95))
+        Assert.Equal(CDbl(Conversoes(4, 1.5)), CDbl(Preco("AuxComb_CustoG", Aux_Combustiveis.c95)), 5)
     End Sub
 
     <Fact>
@@ -42,7 +42,7 @@ Public Class ConfigTests
 
         Assert.Contains(LoadResGlobal.GetString("en_Obrig") & " " & LoadResGlobal.GetString("en_Super"), Mensagens)
         Assert.False(Config.IsDisposed) ' o fecho é cancelado
-        Assert.Equal(0.99!, Preco("AuxComb_CustoL", Aux_Combustivei.Super))
+        Assert.Equal(0.99!, Preco("AuxComb_CustoL", Aux_Combustiveis.Super))
         Assert.Equal(0, CInt(Escalar("SELECT COUNT(1) FROM App_Config WHERE upd = 1 OR AppCon_KmMil = 0")))
         Config.Dispose()
     End Sub
