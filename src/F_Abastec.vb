@@ -5,7 +5,6 @@ Imports System.Data
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Data.SqlServerCe
-Imports RenvotiaCF_DB
 Imports RenvotiaCF_Objs
 
 ''' <summary>
