@@ -1939,7 +1939,7 @@ Public Class F_Abastec
 #End Region
 
 
-    Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
+    Private Sub dGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         dGrid.Select(dGrid.CurrentCell.RowNumber)
         ' In grid view RegNum follows the grid's row, so Delete and the navigation buttons act on
         ' it. Both this and the counter assume Dt_Grid and Dt_Main hold the same rows.
