@@ -1415,33 +1415,33 @@ Public Class F_Abastec
 
             ' Definição dos parametros dos grids
             If App_Km Then
-                SqlStr = ", ROUND(ab_Km, 0) AS " + LoadResLocal.GetString(AppIdioma + "_Km").ToString
+                SqlStr = ", ROUND(ab_Km, 0) AS " + LoadResLocal.GetString(AppIdioma + "_Km")
             Else
                 SqlStr = ", ROUND(ab_Miles, 0) AS " + _
-                                 LoadResLocal.GetString(AppIdioma + "_Milhas").ToString
+                                 LoadResLocal.GetString(AppIdioma + "_Milhas")
             End If
 
             If App_Ltr Then
                 SqlStr = SqlStr & ", ROUND(ab_Litros, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Litros").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Litros") & _
                                     ", ROUND(ab_CustoL, 2)  AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Custo").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Custo") & _
                                     ", ROUND(ab_ValorL, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Total").ToString
+                                    LoadResLocal.GetString(AppIdioma + "_Total")
             Else
                 SqlStr = SqlStr & ", ROUND(ab_Galoes, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Galoes").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Galoes") & _
                                     ",  ROUND(ab_CustoG, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Custo").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Custo") & _
                                     ", ROUND(ab_ValorG, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Total").ToString
+                                    LoadResLocal.GetString(AppIdioma + "_Total")
             End If
 
             ' CONVERT style 3 shows the date as dd/mm/yy. The Filtro parameter hides the field of
             ' the same name.
             Adp_Grid = New SqlCeDataAdapter( _
                                 "SELECT CONVERT(nvarchar(12), ab_Data, 3) AS " + _
-                                LoadResLocal.GetString(AppIdioma + "_Data").ToString & _
+                                LoadResLocal.GetString(AppIdioma + "_Data") & _
                                 SqlStr & _
                                 " FROM Abastecimentos WHERE del=0 AND " & _
                                 "ab_Veiculo ='" + CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), _
