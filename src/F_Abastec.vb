@@ -634,11 +634,9 @@ Public Class F_Abastec
     ''' cleared form takes new criteria.
     ''' </summary>
     Private Sub bt_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim resultado As Short
 
         If EmPesq = True Then
-            resultado = Pesquisar() ' FAz a pesquisa
-            Select Case resultado
+            Select Case Pesquisar() ' FAz a pesquisa
                 Case 0
                     EmPesq = False
                     chk_Data.Visible = False
