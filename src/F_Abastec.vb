@@ -807,12 +807,12 @@ Public Class F_Abastec
 
             ' MIN over no rows is NULL, which CNull maps to -1; the test below then skips the
             ' check, and so does any match of 0 km.
-            Dim OdomAnterior As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
+            Dim OdomSeguinte As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
 
-            If OdomAnterior > 0 Then
+            If OdomSeguinte > 0 Then
                 ' Equal readings are rejected on both sides. Another record on the same date falls
                 ' in both queries, so it can never pass both checks.
-                If Valor >= OdomAnterior Then
+                If Valor >= OdomSeguinte Then
                     ShowWaitCursor(False)
                     MsgBox(SubstituirTexto(LoadResLocal.GetString(AppIdioma + "_OdomInv"), vbCrLf), MsgBoxStyle.Exclamation)
                     Return True
@@ -826,10 +826,10 @@ Public Class F_Abastec
                                                     C_CombosGUIDOpcional).Codigo.ToString + _
                              "' AND ab_Data <='" + Format(dtp_Data.Value, "MM-dd-yyyy") + "'" + FiltroOdom
 
-            Dim OdomPosterior As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
+            Dim OdomPrecedente As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
 
-            If OdomPosterior > 0 Then
-                If Valor <= OdomPosterior Then
+            If OdomPrecedente > 0 Then
+                If Valor <= OdomPrecedente Then
                     ShowWaitCursor(False)
                     MsgBox(SubstituirTexto(LoadResLocal.GetString(AppIdioma + "_OdomInv"), vbCrLf), MsgBoxStyle.Exclamation)
                     Return True
