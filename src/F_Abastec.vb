@@ -5,7 +5,6 @@ Imports System.Data
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports System.Data.SqlServerCe
-Imports RenvotiaCF_DB
 Imports RenvotiaCF_Objs
 
 ''' <summary>
@@ -635,11 +634,9 @@ Public Class F_Abastec
     ''' cleared form takes new criteria.
     ''' </summary>
     Private Sub bt_Ok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim resultado As Short
 
         If EmPesq = True Then
-            resultado = Pesquisar() ' FAz a pesquisa
-            Select Case resultado
+            Select Case Pesquisar() ' FAz a pesquisa
                 Case 0
                     EmPesq = False
                     chk_Data.Visible = False
@@ -810,12 +807,12 @@ Public Class F_Abastec
 
             ' MIN over no rows is NULL, which CNull maps to -1; the test below then skips the
             ' check, and so does any match of 0 km.
-            Dim OdomAnterior As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
+            Dim OdomSeguinte As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
 
-            If OdomAnterior > 0 Then
+            If OdomSeguinte > 0 Then
                 ' Equal readings are rejected on both sides. Another record on the same date falls
                 ' in both queries, so it can never pass both checks.
-                If Valor >= OdomAnterior Then
+                If Valor >= OdomSeguinte Then
                     ShowWaitCursor(False)
                     MsgBox(SubstituirTexto(LoadResLocal.GetString(AppIdioma + "_OdomInv"), vbCrLf), MsgBoxStyle.Exclamation)
                     Return True
@@ -829,10 +826,10 @@ Public Class F_Abastec
                                                     C_CombosGUIDOpcional).Codigo.ToString + _
                              "' AND ab_Data <='" + Format(dtp_Data.Value, "MM-dd-yyyy") + "'" + FiltroOdom
 
-            Dim OdomPosterior As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
+            Dim OdomPrecedente As Integer = CInt(CNull(cmd.ExecuteScalar(), CStr(-1)))
 
-            If OdomPosterior > 0 Then
-                If Valor <= OdomPosterior Then
+            If OdomPrecedente > 0 Then
+                If Valor <= OdomPrecedente Then
                     ShowWaitCursor(False)
                     MsgBox(SubstituirTexto(LoadResLocal.GetString(AppIdioma + "_OdomInv"), vbCrLf), MsgBoxStyle.Exclamation)
                     Return True
@@ -1416,33 +1413,33 @@ Public Class F_Abastec
 
             ' Definição dos parametros dos grids
             If App_Km Then
-                SqlStr = ", ROUND(ab_Km, 0) AS " + LoadResLocal.GetString(AppIdioma + "_Km").ToString
+                SqlStr = ", ROUND(ab_Km, 0) AS " + LoadResLocal.GetString(AppIdioma + "_Km")
             Else
                 SqlStr = ", ROUND(ab_Miles, 0) AS " + _
-                                 LoadResLocal.GetString(AppIdioma + "_Milhas").ToString
+                                 LoadResLocal.GetString(AppIdioma + "_Milhas")
             End If
 
             If App_Ltr Then
                 SqlStr = SqlStr & ", ROUND(ab_Litros, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Litros").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Litros") & _
                                     ", ROUND(ab_CustoL, 2)  AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Custo").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Custo") & _
                                     ", ROUND(ab_ValorL, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Total").ToString
+                                    LoadResLocal.GetString(AppIdioma + "_Total")
             Else
                 SqlStr = SqlStr & ", ROUND(ab_Galoes, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Galoes").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Galoes") & _
                                     ",  ROUND(ab_CustoG, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Custo").ToString & _
+                                    LoadResLocal.GetString(AppIdioma + "_Custo") & _
                                     ", ROUND(ab_ValorG, 2) AS " + _
-                                    LoadResLocal.GetString(AppIdioma + "_Total").ToString
+                                    LoadResLocal.GetString(AppIdioma + "_Total")
             End If
 
             ' CONVERT style 3 shows the date as dd/mm/yy. The Filtro parameter hides the field of
             ' the same name.
             Adp_Grid = New SqlCeDataAdapter( _
                                 "SELECT CONVERT(nvarchar(12), ab_Data, 3) AS " + _
-                                LoadResLocal.GetString(AppIdioma + "_Data").ToString & _
+                                LoadResLocal.GetString(AppIdioma + "_Data") & _
                                 SqlStr & _
                                 " FROM Abastecimentos WHERE del=0 AND " & _
                                 "ab_Veiculo ='" + CType(cmb_Veiculo.Items(cmb_Veiculo.SelectedIndex), _
@@ -1940,7 +1937,7 @@ Public Class F_Abastec
 #End Region
 
 
-    Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
+    Private Sub dGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         dGrid.Select(dGrid.CurrentCell.RowNumber)
         ' In grid view RegNum follows the grid's row, so Delete and the navigation buttons act on
         ' it. Both this and the counter assume Dt_Grid and Dt_Main hold the same rows.
