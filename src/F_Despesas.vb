@@ -879,7 +879,7 @@ Public Class F_Despesas
         End Try
     End Sub
 
-    Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
+    Private Sub dGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         ' The whole row is highlighted, and the counter uses the Dt_Main count, which matches the
         ' grid because both use the same filter.
         dGrid.Select(dGrid.CurrentCell.RowNumber)
