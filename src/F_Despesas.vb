@@ -577,7 +577,7 @@ Public Class F_Despesas
 
         Try
             If InfoAlt = True Or RegNovo = True Then
-                Dim Resp As Integer = MsgBox(CType(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), String), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
+                Dim Resp As Integer = MsgBox(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
                 If Resp = MsgBoxResult.Yes Then
                     SavRegTest = SavInfo()
                     Disparou = False
