@@ -577,7 +577,7 @@ Public Class F_Despesas
 
         Try
             If InfoAlt = True Or RegNovo = True Then
-                Dim Resp As Integer = MsgBox(CType(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), String), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
+                Dim Resp As Integer = MsgBox(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question)
                 If Resp = MsgBoxResult.Yes Then
                     SavRegTest = SavInfo()
                     Disparou = False
@@ -879,7 +879,7 @@ Public Class F_Despesas
         End Try
     End Sub
 
-    Private Sub dGrid_CurrentCellChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
+    Private Sub dGrid_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dGrid.CurrentCellChanged
         ' The whole row is highlighted, and the counter uses the Dt_Main count, which matches the
         ' grid because both use the same filter.
         dGrid.Select(dGrid.CurrentCell.RowNumber)
