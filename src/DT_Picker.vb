@@ -231,28 +231,28 @@ Module DT_Picker
         ' against this field.
         pnlDateTimePickerText = pnlDTP_Text
         Try
-            Dim NieUwePickerKoekie As IntPtr
-            Dim Moeder As IntPtr = GetWindow(FormHandle, GW_CHILD)
-            Dim Gouw As IntPtr = creeper(Moeder)
+            Dim NewPicker As IntPtr
+            Dim FirstChild As IntPtr = GetWindow(FormHandle, GW_CHILD)
+            Dim ParentPanel As IntPtr = creeper(FirstChild)
 
-            If Gouw.Equals(IntPtr.Zero) Then
+            If ParentPanel.Equals(IntPtr.Zero) Then
                 MsgBox("Lamentamos, mas ocorreu um erro..." & vbNewLine & "Erro Janela Principal: " & CType(Runtime.InteropServices.Marshal.GetLastWin32Error, String), MsgBoxStyle.Critical, "WinAPI Error")
                 Return IntPtr.Zero
             End If
 
             If ShowNone = False Then
-                NieUwePickerKoekie = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
+                NewPicker = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER, 0, 0, cWidth, cHeight, ParentPanel, 0, 0, Nothing)
             Else
                 ' DTS_SHOWNONE adds a check box so the user can leave the date empty. The style
                 ' bits are distinct, so adding them is the same as Or.
-                NieUwePickerKoekie = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER + DTS_SHOWNONE, 0, 0, cWidth, cHeight, Gouw, 0, 0, Nothing)
+                NewPicker = CreateWindowEx(0, (DATETIMEPICK_CLASS & vbNullChar).ToCharArray, vbNullChar.ToCharArray, WS_CHILD + WS_VISIBLE + WS_BORDER + DTS_SHOWNONE, 0, 0, cWidth, cHeight, ParentPanel, 0, 0, Nothing)
             End If
 
-            If NieUwePickerKoekie.Equals(IntPtr.Zero) Then
+            If NewPicker.Equals(IntPtr.Zero) Then
                 MsgBox("Lamentamos, mas ocorreu um erro..." & vbNewLine & CType(Runtime.InteropServices.Marshal.GetLastWin32Error, String), MsgBoxStyle.Critical, "WinAPI Error")
                 Return IntPtr.Zero
             Else
-                Return NieUwePickerKoekie
+                Return NewPicker
             End If
 
         Catch ex As Exception
@@ -270,14 +270,14 @@ Module DT_Picker
         Do
             If isDTPicker(h) Then Return h
             Dim J As IntPtr = GetWindow(h, GW_CHILD)
-            Dim Wortel As IntPtr
+            Dim Found As IntPtr
 
             If J.Equals(IntPtr.Zero) = False Then
                 If (isDTPicker(J)) Then Return J
-                Wortel = creeper(J)
+                Found = creeper(J)
             End If
 
-            If Wortel.Equals(IntPtr.Zero) = False Then Return Wortel
+            If Found.Equals(IntPtr.Zero) = False Then Return Found
 
             h = GetWindow(h, GW_HWNDNEXT)
         Loop While h.Equals(IntPtr.Zero) = False

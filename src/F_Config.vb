@@ -342,19 +342,19 @@ Public Class F_Config
     ' Devolve o valor do MsgBox 
     Private Function SavRegTest() As Byte 'Devolver um byte para se poder devolver e fechar if
 
-        Dim SavRegHelper As Integer
+        Dim Resp As Integer
         ' The prompt appears only when fuel, unit or intervention data changed since the last load
         ' or save.
         If InfoAlt OrElse IntervAlt Then
             Disparou = True
             'Alterações foram efectuadas.
             'Save confirmation. Gravar alterações?            
-            SavRegHelper = MsgBox(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), _
+            Resp = MsgBox(LoadResGlobal.GetString(AppIdioma & "_SavRegTest"), _
                MsgBoxStyle.YesNoCancel Or MsgBoxStyle.OKOnly Or MsgBoxStyle.Question)
-            If SavRegHelper = MsgBoxResult.Yes Then 'Gravar
+            If Resp = MsgBoxResult.Yes Then 'Gravar
                 SavRegTest = SavInfo()
                 Disparou = False
-            ElseIf SavRegHelper = MsgBoxResult.No Then 'Não gravar
+            ElseIf Resp = MsgBoxResult.No Then 'Não gravar
                 InfoAlt = False
                 IntervAlt = False
                 SavRegTest = False
@@ -471,7 +471,7 @@ Public Class F_Config
     End Sub
 
     Private Sub txb_Dec_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txb_95.KeyPress, txb_98.KeyPress, txb_Gasoleo.KeyPress, txb_GPL.KeyPress, txb_Super.KeyPress
-        Dim TextChar As TextBox = CType(sender, TextBox)
+        Dim txb As TextBox = CType(sender, TextBox)
         ' Accepted keys are digits 48 to 57, backspace 8 and the first character of DecSep; any
         ' other key is swallowed with a beep.
         If (Asc(e.KeyChar) < 48 Or Asc(e.KeyChar) > 57) And _
@@ -479,7 +479,7 @@ Public Class F_Config
            (Asc(e.KeyChar) <> Asc(DecSep)) Then
             Beep()
             e.Handled = True
-        ElseIf Asc(e.KeyChar) = Asc(DecSep) And Not (InStr(TextChar.Text, DecSep) = 0) Then
+        ElseIf Asc(e.KeyChar) = Asc(DecSep) And Not (InStr(txb.Text, DecSep) = 0) Then
             Beep()
             e.Handled = True
         Else

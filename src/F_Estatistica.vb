@@ -56,7 +56,7 @@ Public Class F_Estatistica
         Else
             Dim c_AuxComb_Custo As String
             Dim c_ab_Litros As String
-            Dim TotalCom_100, QuantUlt, QuantTot As Double
+            Dim CustoComb, QuantUlt, QuantTot As Double
             Dim OdometroUlt, OdometroTot As Integer
             Dim DataActual As DateTime
             Dim OdometroUltAbast As Integer
@@ -106,7 +106,7 @@ Public Class F_Estatistica
                     " WHERE Veiculos.Del = 0 AND ve_Cod = @ve_Cod"
                 ' Unit price of the vehicle's fuel type, per litre or per gallon according to the
                 ' setting.
-                TotalCom_100 = cmd.ExecuteScalar
+                CustoComb = cmd.ExecuteScalar
                 cmd.CommandText = "SELECT MAX(ab_Data) AS MaxDUA, MAX(" & c_ab_Km & ") AS MaxOUA FROM Abastecimentos WHERE Del = 0 AND ab_Veiculo = @ve_Cod"
                 dr = cmd.ExecuteReader
                 dr.Read()
@@ -142,9 +142,9 @@ Public Class F_Estatistica
                 ' Consumption per 100 distance units, e.g. 40 L over 500 km gives 100 * 40 / 500 =
                 ' 8.
                 txb_ConsUlt.Text = Math.Round(100 * QuantUlt / OdometroUlt, 2) 'consumo ultima altura
-                txb_ValorUlt.Text = Math.Round(TotalCom_100 * QuantUlt, 2)
+                txb_ValorUlt.Text = Math.Round(CustoComb * QuantUlt, 2)
                 ' Cost per 100 units is unit price times consumption, e.g. 1.5 * 8 = 12.
-                txb_TotalUlt.Text = Math.Round(TotalCom_100 * (100 * QuantUlt / OdometroUlt), 2)
+                txb_TotalUlt.Text = Math.Round(CustoComb * (100 * QuantUlt / OdometroUlt), 2)
                 '-------------------------------------------------------------------------------------------------------
                 cmd.CommandText = "SELECT " & app_Kms & " - " & c_veic_Km & " FROM Veiculos WHERE del=0 AND ve_Cod = @ve_Cod"
                 OdometroTot = cmd.ExecuteScalar 'Kms totais
@@ -155,8 +155,8 @@ Public Class F_Estatistica
                 QuantTot = cmd.ExecuteScalar 'totais
                 txb_QuantTot.Text = Math.Round(QuantTot, 2)
                 txb_ConsTot.Text = Math.Round(100 * QuantTot / OdometroTot, 2)
-                txb_ValorTot.Text = Math.Round(TotalCom_100 * QuantTot, 2)
-                txb_TotalTot.Text = Math.Round(TotalCom_100 * (100 * QuantTot / OdometroTot), 2)
+                txb_ValorTot.Text = Math.Round(CustoComb * QuantTot, 2)
+                txb_TotalTot.Text = Math.Round(CustoComb * (100 * QuantTot / OdometroTot), 2)
                 ShowWaitCursor(False)
 
             Catch ex As SqlServerCe.SqlCeException

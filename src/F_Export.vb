@@ -12,8 +12,8 @@ Public Class F_Export
     Public LoadResLocal As System.Resources.ResourceManager
 
 
-    Private SyncFileW As FileStream                ' Para escrever para o ficheiro
-    Private SyncSTW As StreamWriter
+    Private ExportFileW As FileStream                ' Para escrever para o ficheiro
+    Private ExportSTW As StreamWriter
 
     Private strComSucesso As String
     Private strComErro As String
@@ -501,11 +501,11 @@ Public Class F_Export
         Dim blnFirstTime As Boolean
         Dim ConexaoDB_CE As SqlCeConnection
         Dim Resultado_CE As SqlCeDataReader
-        Dim cmb_CE As SqlCeCommand
+        Dim cmd_CE As SqlCeCommand
         Dim strColunas As String
         Dim strLinha As String
         Dim intLoop As Integer
-        Dim cmb_CE_Aux As SqlCeCommand
+        Dim cmd_CE_Aux As SqlCeCommand
         Dim intTotal As Integer
 
         Dim intCol As Int16 = 0
@@ -517,18 +517,18 @@ Public Class F_Export
 
         ConexaoDB_CE = New SqlCeConnection(strConstring & strPassword & M_FuncoesGerais.EncDec("", -1).Trim)
 
-        cmb_CE = New SqlCeCommand(strSelect, ConexaoDB_CE)
+        cmd_CE = New SqlCeCommand(strSelect, ConexaoDB_CE)
 
         Try
 
             lbl_Info.Text = vbNewLine & vbNewLine & LoadResLocal.GetString(M_Principal.AppIdioma & "_Exportar") & " " & FileName & " ..."
             Refresh()
 
-            cmb_CE_Aux = New SqlCeCommand(strSelectCount, M_Principal.RenvotiaDBCE)
+            cmd_CE_Aux = New SqlCeCommand(strSelectCount, M_Principal.RenvotiaDBCE)
 
             If M_Principal.RenvotiaDBCE.State = ConnectionState.Closed Then M_Principal.RenvotiaDBCE.Open()
 
-            intTotal = CType(cmb_CE_Aux.ExecuteScalar, Integer)
+            intTotal = CType(cmd_CE_Aux.ExecuteScalar, Integer)
 
             M_Principal.RenvotiaDBCE.Close()
 
@@ -536,12 +536,12 @@ Public Class F_Export
                 File.Delete(OpenNETCF.WinAPI.Core.GetSystemFolderPath(OpenNETCF.WinAPI.Core.SystemFolders.Personal) & "\" & FileName & strData & strFormato)
             End If
 
-            SyncFileW = New FileStream(OpenNETCF.WinAPI.Core.GetSystemFolderPath(OpenNETCF.WinAPI.Core.SystemFolders.Personal) & "\" & FileName & strData & strFormato, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
-            SyncSTW = New StreamWriter(SyncFileW, System.Text.Encoding.Default)
+            ExportFileW = New FileStream(OpenNETCF.WinAPI.Core.GetSystemFolderPath(OpenNETCF.WinAPI.Core.SystemFolders.Personal) & "\" & FileName & strData & strFormato, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite)
+            ExportSTW = New StreamWriter(ExportFileW, System.Text.Encoding.Default)
 
             ConexaoDB_CE.Open()
 
-            Resultado_CE = cmb_CE.ExecuteReader()
+            Resultado_CE = cmd_CE.ExecuteReader()
 
             Do While Resultado_CE.Read()
 
@@ -586,11 +586,11 @@ Public Class F_Export
                 Next intCol
 
                 If blnFirstTime = False Then
-                    SyncSTW.WriteLine(strColunas)
+                    ExportSTW.WriteLine(strColunas)
                     blnFirstTime = True
                 End If
 
-                SyncSTW.WriteLine(strLinha)
+                ExportSTW.WriteLine(strLinha)
                 strLinha = ""
 
                 Try
@@ -617,8 +617,8 @@ Public Class F_Export
 
             MsgBox(Err.Number & " - " & ex.Message, MsgBoxStyle.Critical)
         Finally
-            If Not SyncSTW Is Nothing Then SyncSTW.Close()
-            If Not SyncFileW Is Nothing Then SyncFileW.Close()
+            If Not ExportSTW Is Nothing Then ExportSTW.Close()
+            If Not ExportFileW Is Nothing Then ExportFileW.Close()
             If Not Resultado_CE Is Nothing Then Resultado_CE.Close()
             ConexaoDB_CE.Close()
         End Try

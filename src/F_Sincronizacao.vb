@@ -262,15 +262,15 @@ Public Class F_Sincronizacao
                 Try
 
                     M_FuncoesGerais.ShowWaitCursor(True)
-                    Dim PackPo As F_Sync = New F_Sync
+                    Dim DelPPC As F_Sync = New F_Sync
 
-                    PackPo.Iniform()
-                    PackPo.Show()
+                    DelPPC.Iniform()
+                    DelPPC.Show()
 
                     M_FuncoesGerais.ShowWaitCursor(False)
                     Application.DoEvents()
 
-                    If PackPo.ClearPocket Then
+                    If DelPPC.ClearPocket Then
                         Me.Close()
                     End If
 
