@@ -658,7 +658,7 @@ Public Class F_Export
             InputPanel1.Enabled = True
         Catch ex As Exception
             If Err.Number <> 5 Then
-                MsgBox(Err.Description, 0)
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly)
             End If
         End Try
 
@@ -676,7 +676,7 @@ Public Class F_Export
             InputPanel1.Enabled = False
         Catch ex As Exception
             If Err.Number <> 5 Then
-                MsgBox(Err.Description, 0)
+                MsgBox(Err.Description, MsgBoxStyle.OkOnly)
             End If
         End Try
 

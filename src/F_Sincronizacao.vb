@@ -193,7 +193,7 @@ Public Class F_Sincronizacao
                     End If
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
@@ -236,7 +236,7 @@ Public Class F_Sincronizacao
                 End If
             Catch ex As Exception
                 M_FuncoesGerais.ShowWaitCursor(False)
-                MsgBox(Err.Number & "-" & ex.Message, 16)
+                MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
             Finally
                 If Not IsNothing(RenvotiaDB) Then
                     RenvotiaDB.Close()
@@ -276,7 +276,7 @@ Public Class F_Sincronizacao
 
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
@@ -322,7 +322,7 @@ Public Class F_Sincronizacao
 
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
