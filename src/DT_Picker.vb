@@ -225,7 +225,7 @@ Module DT_Picker
         Dim InitEx As New InitCommonControlsExType()
         InitEx.dwSize = System.Runtime.InteropServices.Marshal.SizeOf(InitEx)
         InitEx.dwICC = ICC_DATE_CLASSES
-        Dim success As Boolean = InitCommonControlsEx(InitEx)
+        InitCommonControlsEx(InitEx)
 
         ' This must be stored before creeper runs, because isDTPicker compares each window's text
         ' against this field.
