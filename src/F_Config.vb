@@ -493,7 +493,7 @@ Public Class F_Config
     Private Sub Tabs_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Tabs.SelectedIndexChanged
 
         'Match.Menu to Activate new intervenções or outros or Systemic 
-        If (Not SavRegTest()) Then 'Y = 6, N = 7
+        If (Not SavRegTest()) Then
             ' The tab is identified by its ContextMenu, not by its index; the designer gives
             ' cMenu_Interv to tab_Interv. SelectTab "I" is what enables New, Save and Delete.
             If Tabs.TabPages(Tabs.SelectedIndex).ContextMenu Is cMenu_Interv Then
