@@ -193,7 +193,7 @@ Public Class F_Sincronizacao
                     End If
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
@@ -236,7 +236,7 @@ Public Class F_Sincronizacao
                 End If
             Catch ex As Exception
                 M_FuncoesGerais.ShowWaitCursor(False)
-                MsgBox(Err.Number & "-" & ex.Message, 16)
+                MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
             Finally
                 If Not IsNothing(RenvotiaDB) Then
                     RenvotiaDB.Close()
@@ -262,21 +262,21 @@ Public Class F_Sincronizacao
                 Try
 
                     M_FuncoesGerais.ShowWaitCursor(True)
-                    Dim PackPo As F_Sync = New F_Sync
+                    Dim DelPPC As F_Sync = New F_Sync
 
-                    PackPo.Iniform()
-                    PackPo.Show()
+                    DelPPC.Iniform()
+                    DelPPC.Show()
 
                     M_FuncoesGerais.ShowWaitCursor(False)
                     Application.DoEvents()
 
-                    If PackPo.ClearPocket Then
+                    If DelPPC.ClearPocket Then
                         Me.Close()
                     End If
 
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
@@ -322,7 +322,7 @@ Public Class F_Sincronizacao
 
                 Catch ex As Exception
                     M_FuncoesGerais.ShowWaitCursor(False)
-                    MsgBox(Err.Number & "-" & ex.Message, 16)
+                    MsgBox(Err.Number & "-" & ex.Message, MsgBoxStyle.Critical)
                 Finally
                     If Not IsNothing(RenvotiaDB) Then
                         RenvotiaDB.Close()
