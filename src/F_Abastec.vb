@@ -126,15 +126,15 @@ Public Class F_Abastec
             ' AuxComb_Res 0 to 4 select the localized fuel name; any other value leaves Descricao
             ' unset.
             Select Case CInt(SqlReader("AuxComb_Res"))
-                Case 0
+                Case Aux_Combustiveis.Super
                     Obj_C.Descricao = LoadResGlobal.GetString(AppIdioma + "_Super")
-                Case 1
+                Case Aux_Combustiveis.c95
                     Obj_C.Descricao = LoadResGlobal.GetString(AppIdioma + "_95")
-                Case 2
+                Case Aux_Combustiveis.c98
                     Obj_C.Descricao = LoadResGlobal.GetString(AppIdioma + "_98")
-                Case 3
+                Case Aux_Combustiveis.Gasoleo
                     Obj_C.Descricao = LoadResGlobal.GetString(AppIdioma + "_Gasoleo")
-                Case 4
+                Case Aux_Combustiveis.GPL
                     Obj_C.Descricao = LoadResGlobal.GetString(AppIdioma + "_GPL")
             End Select
             cmb_Combustivel.Items.Add(Obj_C)

@@ -395,7 +395,7 @@ Public Class F_Config
             ' Rows with any other AuxComb_Res are ignored, and their text box keeps whatever it
             ' held.
             Select Case QuerieDataReader("AuxComb_Res")
-                Case 0
+                Case Aux_Combustiveis.Super
                     If App_Ltr Then
                         ' Prices are shown rounded to 2 decimals, so 1.4589 shows as 1.46, and a
                         ' later save writes back the rounded figure.
@@ -403,25 +403,25 @@ Public Class F_Config
                     Else
                         txb_Super.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoG")), 2))
                     End If
-                Case 1
+                Case Aux_Combustiveis.c95
                     If App_Ltr Then
                         txb_95.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoL")), 2))
                     Else
                         txb_95.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoG")), 2))
                     End If
-                Case 2
+                Case Aux_Combustiveis.c98
                     If App_Ltr Then
                         txb_98.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoL")), 2))
                     Else
                         txb_98.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoG")), 2))
                     End If
-                Case 3
+                Case Aux_Combustiveis.Gasoleo
                     If App_Ltr Then
                         txb_Gasoleo.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoL")), 2))
                     Else
                         txb_Gasoleo.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoG")), 2))
                     End If
-                Case 4
+                Case Aux_Combustiveis.GPL
                     If App_Ltr Then txb_GPL.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoL")), 2)) Else txb_GPL.Text = CStr(Math.Round(CDbl(QuerieDataReader("AuxComb_CustoG")), 2))
             End Select
         End While
