@@ -456,17 +456,17 @@ LabCont:
     Private Sub mnu_Abastec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Abastec.Click
 
         Dim f_Abastec As F_Abastec
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -486,17 +486,17 @@ LabCont:
     Private Sub mnu_Desloc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Desloc.Click
 
         Dim f_Desloc As F_Desloc
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -515,17 +515,17 @@ LabCont:
 
     Private Sub mnu_Revisoes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Revisoes.Click
         Dim f_Revisoes As F_Revisoes
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -574,17 +574,17 @@ LabCont:
     Private Sub mnu_Estatisticas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Estatisticas.Click
 
         Dim f_Estatis As F_Estatistica
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
