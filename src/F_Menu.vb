@@ -618,7 +618,7 @@ LabCont:
     End Sub
 
     Private Sub ReportErro(ByVal strTipo As String, Optional ByVal Mensagem As String = "")
-        Dim File As FileStream
+        Dim fs As FileStream
         Dim sw As StreamWriter
 
         Try
@@ -627,8 +627,8 @@ LabCont:
                 System.IO.File.Delete(GetAppPath() & "KLOnLine_Log.txt")
             End If
 
-            File = New FileStream(GetAppPath() & "KLOnLine_Log.txt", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Write)
-            sw = New StreamWriter(File, System.Text.Encoding.Default)
+            fs = New FileStream(GetAppPath() & "KLOnLine_Log.txt", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Write)
+            sw = New StreamWriter(fs, System.Text.Encoding.Default)
 
             sw.WriteLine(Date.Today.ToShortDateString & " - " & TimeOfDay.ToShortTimeString)
             sw.WriteLine(strTipo)
@@ -639,7 +639,7 @@ LabCont:
             End If
 
             sw.Close()
-            File.Close()
+            fs.Close()
 
         Catch e As Exception
             MsgBox(CStr(Err().Number) & " - " & e.Message, MsgBoxStyle.Exclamation)
@@ -653,7 +653,7 @@ LabCont:
         Dim sdap As SqlCeDataAdapter
         Dim cb As SqlCeCommandBuilder
 
-        Dim dsTables, dsTablesProfileConf As DataSet
+        Dim dsTables, dsTablesLocal As DataSet
         Dim sinc As Short
         Dim sqlcmCE As SqlCeCommand
 
@@ -716,7 +716,7 @@ LabCont:
                 Exit Sub
             End If
 
-            dsTablesProfileConf = dsTables.Clone
+            dsTablesLocal = dsTables.Clone
             Server.Abort()
             Server = Nothing
 
@@ -781,17 +781,17 @@ LabCont:
                 End If
 
 
-                sdap.Fill(dsTablesProfileConf, tables(i, 0))
-                dsTablesProfileConf.Tables.Item(i).PrimaryKey = New DataColumn() {dsTablesProfileConf.Tables.Item(i).Columns.Item(tables(i, 2))}
+                sdap.Fill(dsTablesLocal, tables(i, 0))
+                dsTablesLocal.Tables.Item(i).PrimaryKey = New DataColumn() {dsTablesLocal.Tables.Item(i).Columns.Item(tables(i, 2))}
 
                 For j As Integer = 0 To dsTables.Tables.Item(i).Rows.Count - 1
 
                     If i < 7 Then
                         row = Nothing
-                        row = dsTablesProfileConf.Tables.Item(i).Rows.Find(dsTables.Tables.Item(i).Rows(j).Item(tables(i, 2)))
+                        row = dsTablesLocal.Tables.Item(i).Rows.Find(dsTables.Tables.Item(i).Rows(j).Item(tables(i, 2)))
                         If Not (IsNothing(row)) Then
                             If row.Item("del") <> True Then
-                                GoTo Labelss
+                                GoTo ProximoRegisto
                             Else
                                 If Not fRemove Then
                                     MsgBox(LoadResGeral.GetString(AppIdioma & "_Warning1"), MsgBoxStyle.Exclamation)
@@ -803,9 +803,9 @@ LabCont:
                                     fRemove = True
                                 End If
                                 row.Delete()
-                                sdap.Update(dsTablesProfileConf, tables(i, 0))
+                                sdap.Update(dsTablesLocal, tables(i, 0))
 
-                                row = dsTablesProfileConf.Tables.Item(i).NewRow
+                                row = dsTablesLocal.Tables.Item(i).NewRow
 
                                 row.BeginEdit()
 
@@ -818,24 +818,24 @@ LabCont:
                                 row.Item("del") = 0
 
                                 row.EndEdit()
-                                dsTablesProfileConf.Tables.Item(i).Rows.Add(row)
+                                dsTablesLocal.Tables.Item(i).Rows.Add(row)
                             End If
-                            GoTo Labelss
+                            GoTo ProximoRegisto
                         End If
                     End If
 
 
-                    row = dsTablesProfileConf.Tables.Item(i).NewRow
+                    row = dsTablesLocal.Tables.Item(i).NewRow
                     row.BeginEdit()
                     For numItem As Integer = 0 To dsTables.Tables.Item(i).Columns.Count - 1
                         row(numItem) = dsTables.Tables.Item(i).Rows(j).Item(numItem)
                     Next
                     row.EndEdit()
-                    dsTablesProfileConf.Tables.Item(i).Rows.Add(row)
-Labelss:
+                    dsTablesLocal.Tables.Item(i).Rows.Add(row)
+ProximoRegisto:
                 Next
 
-                sdap.Update(dsTablesProfileConf, tables(i, 0))
+                sdap.Update(dsTablesLocal, tables(i, 0))
 
                 m_Progress.NextPosition(LoadResGeral.GetString(AppIdioma & "_Updating"))
             Next
