@@ -58,11 +58,9 @@ Public Class F_Idiomas
                 ChangeForm = True
                 Me.Close()
 
-            Catch eEx As System.Data.SqlServerCe.SqlCeException
-                Dim ex As System.Data.SqlServerCe.SqlCeException = eEx
+            Catch ex As System.Data.SqlServerCe.SqlCeException
                 MsgBox(ex.NativeError & " - " & ex.Message & Chr(10) & Chr(10) & ex.Source, MsgBoxStyle.Critical)
-            Catch ee As Exception
-                Dim ex As Exception = ee
+            Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Critical)
             Finally
                 ' This runs on every path and closes the shared connection even if it was already
