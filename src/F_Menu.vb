@@ -174,7 +174,6 @@ LabCont:
 
                     sqlDataReader.Read()
 
-                    '******************************************
                     Dim filePath As String
                     Dim fs As FileStream
                     Dim bw As BinaryWriter
@@ -689,7 +688,6 @@ LabCont:
             ShowWaitCursor(True)
 
             sinc = 0
-            '*** INICIO GARANTIA DE ENVIO DA MATRICULA
             ReDim darray(0)
 
             sqlcm = New SqlCeCommand("SELECT act_LastPub FROM Actualizacoes", RenvotiaDBCE)
