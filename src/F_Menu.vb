@@ -174,7 +174,6 @@ LabCont:
 
                     sqlDataReader.Read()
 
-                    '******************************************
                     Dim filePath As String
                     Dim fs As FileStream
                     Dim bw As BinaryWriter
@@ -456,17 +455,17 @@ LabCont:
     Private Sub mnu_Abastec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Abastec.Click
 
         Dim f_Abastec As F_Abastec
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -486,17 +485,17 @@ LabCont:
     Private Sub mnu_Desloc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Desloc.Click
 
         Dim f_Desloc As F_Desloc
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -515,17 +514,17 @@ LabCont:
 
     Private Sub mnu_Revisoes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Revisoes.Click
         Dim f_Revisoes As F_Revisoes
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -574,17 +573,17 @@ LabCont:
     Private Sub mnu_Estatisticas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Estatisticas.Click
 
         Dim f_Estatis As F_Estatistica
-        Dim sqlDataReader As SqlCeCommand
+        Dim sqlSelect As SqlCeCommand
 
         PlayWave(1)
 
         ShowWaitCursor(True)
-        sqlDataReader = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
+        sqlSelect = New SqlCeCommand("SELECT count(1) FROM Veiculos WHERE del=0", RenvotiaDBCE)
 
         If RenvotiaDBCE.State = ConnectionState.Closed Then
             RenvotiaDBCE.Open()
         End If
-        If sqlDataReader.ExecuteScalar() = 0 Then
+        If sqlSelect.ExecuteScalar() = 0 Then
             ShowWaitCursor(False)
             MsgBox(LoadResGlobal.GetString(AppIdioma & "_BOF_EOF"), MsgBoxStyle.Exclamation)
             RenvotiaDBCE.Close()
@@ -618,7 +617,7 @@ LabCont:
     End Sub
 
     Private Sub ReportErro(ByVal strTipo As String, Optional ByVal Mensagem As String = "")
-        Dim File As FileStream
+        Dim fs As FileStream
         Dim sw As StreamWriter
 
         Try
@@ -627,8 +626,8 @@ LabCont:
                 System.IO.File.Delete(GetAppPath() & "KLOnLine_Log.txt")
             End If
 
-            File = New FileStream(GetAppPath() & "KLOnLine_Log.txt", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Write)
-            sw = New StreamWriter(File, System.Text.Encoding.Default)
+            fs = New FileStream(GetAppPath() & "KLOnLine_Log.txt", FileMode.OpenOrCreate, FileAccess.Write, FileShare.Write)
+            sw = New StreamWriter(fs, System.Text.Encoding.Default)
 
             sw.WriteLine(Date.Today.ToShortDateString & " - " & TimeOfDay.ToShortTimeString)
             sw.WriteLine(strTipo)
@@ -639,7 +638,7 @@ LabCont:
             End If
 
             sw.Close()
-            File.Close()
+            fs.Close()
 
         Catch e As Exception
             MsgBox(CStr(Err().Number) & " - " & e.Message, MsgBoxStyle.Exclamation)
@@ -653,7 +652,7 @@ LabCont:
         Dim sdap As SqlCeDataAdapter
         Dim cb As SqlCeCommandBuilder
 
-        Dim dsTables, dsTablesProfileConf As DataSet
+        Dim dsTables, dsTablesLocal As DataSet
         Dim sinc As Short
         Dim sqlcmCE As SqlCeCommand
 
@@ -689,7 +688,6 @@ LabCont:
             ShowWaitCursor(True)
 
             sinc = 0
-            '*** INICIO GARANTIA DE ENVIO DA MATRICULA
             ReDim darray(0)
 
             sqlcm = New SqlCeCommand("SELECT act_LastPub FROM Actualizacoes", RenvotiaDBCE)
@@ -716,7 +714,7 @@ LabCont:
                 Exit Sub
             End If
 
-            dsTablesProfileConf = dsTables.Clone
+            dsTablesLocal = dsTables.Clone
             Server.Abort()
             Server = Nothing
 
@@ -781,17 +779,17 @@ LabCont:
                 End If
 
 
-                sdap.Fill(dsTablesProfileConf, tables(i, 0))
-                dsTablesProfileConf.Tables.Item(i).PrimaryKey = New DataColumn() {dsTablesProfileConf.Tables.Item(i).Columns.Item(tables(i, 2))}
+                sdap.Fill(dsTablesLocal, tables(i, 0))
+                dsTablesLocal.Tables.Item(i).PrimaryKey = New DataColumn() {dsTablesLocal.Tables.Item(i).Columns.Item(tables(i, 2))}
 
                 For j As Integer = 0 To dsTables.Tables.Item(i).Rows.Count - 1
 
                     If i < 7 Then
                         row = Nothing
-                        row = dsTablesProfileConf.Tables.Item(i).Rows.Find(dsTables.Tables.Item(i).Rows(j).Item(tables(i, 2)))
+                        row = dsTablesLocal.Tables.Item(i).Rows.Find(dsTables.Tables.Item(i).Rows(j).Item(tables(i, 2)))
                         If Not (IsNothing(row)) Then
                             If row.Item("del") <> True Then
-                                GoTo Labelss
+                                GoTo ProximoRegisto
                             Else
                                 If Not fRemove Then
                                     MsgBox(LoadResGeral.GetString(AppIdioma & "_Warning1"), MsgBoxStyle.Exclamation)
@@ -803,9 +801,9 @@ LabCont:
                                     fRemove = True
                                 End If
                                 row.Delete()
-                                sdap.Update(dsTablesProfileConf, tables(i, 0))
+                                sdap.Update(dsTablesLocal, tables(i, 0))
 
-                                row = dsTablesProfileConf.Tables.Item(i).NewRow
+                                row = dsTablesLocal.Tables.Item(i).NewRow
 
                                 row.BeginEdit()
 
@@ -818,24 +816,24 @@ LabCont:
                                 row.Item("del") = 0
 
                                 row.EndEdit()
-                                dsTablesProfileConf.Tables.Item(i).Rows.Add(row)
+                                dsTablesLocal.Tables.Item(i).Rows.Add(row)
                             End If
-                            GoTo Labelss
+                            GoTo ProximoRegisto
                         End If
                     End If
 
 
-                    row = dsTablesProfileConf.Tables.Item(i).NewRow
+                    row = dsTablesLocal.Tables.Item(i).NewRow
                     row.BeginEdit()
                     For numItem As Integer = 0 To dsTables.Tables.Item(i).Columns.Count - 1
                         row(numItem) = dsTables.Tables.Item(i).Rows(j).Item(numItem)
                     Next
                     row.EndEdit()
-                    dsTablesProfileConf.Tables.Item(i).Rows.Add(row)
-Labelss:
+                    dsTablesLocal.Tables.Item(i).Rows.Add(row)
+ProximoRegisto:
                 Next
 
-                sdap.Update(dsTablesProfileConf, tables(i, 0))
+                sdap.Update(dsTablesLocal, tables(i, 0))
 
                 m_Progress.NextPosition(LoadResGeral.GetString(AppIdioma & "_Updating"))
             Next
