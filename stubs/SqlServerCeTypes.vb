@@ -182,7 +182,7 @@ Namespace System.Data.SqlServerCe
                         If TypeOf v Is String Then
                             Dim b As Boolean
                             If Boolean.TryParse(DirectCast(v, String).Trim(), b) Then Return b
-                            Return CDbl(Val(v)) <> 0
+                            Return Val(v) <> 0
                         End If
                         Return CDbl(v) <> 0
                     Case "datetime"
@@ -191,7 +191,7 @@ Namespace System.Data.SqlServerCe
                         If TryParseDate(v.ToString(), d) Then Return d
                         Return Date.Parse(v.ToString(), CultureInfo.InvariantCulture)
                     Case "real" : Return CSng(Number(v))
-                    Case "float" : Return CDbl(Number(v))
+                    Case "float" : Return Number(v)
                     Case "int" : Return CInt(Number(v))
                     Case "smallint" : Return CShort(Number(v))
                     Case "image"
