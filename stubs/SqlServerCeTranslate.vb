@@ -76,8 +76,7 @@ Namespace System.Data.SqlServerCe
         ''' <summary>Translates a SQL CE statement into SQLite statements (a CREATE TABLE with an IDENTITY
         ''' column adds its trigger). conn gives the tables' column types (may be Nothing: types unknown).</summary>
         Public Shared Function Translate(ByVal sql As String, ByVal conn As SqlCeConnection) As List(Of SqlCeStatement)
-            Dim t As New SqlCeTranslator(sql, SchemaOf(conn))
-            Return t.TranslateAll()
+            Return New SqlCeTranslator(sql, SchemaOf(conn)).TranslateAll()
         End Function
 
         ''' <summary>The table a SELECT reads and the result columns taken from it (for the command builder).</summary>
@@ -334,8 +333,7 @@ Namespace System.Data.SqlServerCe
         End Sub
 
         Private Function Peek(Optional ByVal ahead As Integer = 0) As Tok
-            Dim k As Integer = Math.Min(m_Pos + ahead, m_Toks.Count - 1)
-            Return m_Toks(k)
+            Return m_Toks(Math.Min(m_Pos + ahead, m_Toks.Count - 1))
         End Function
 
         Private Function Take() As Tok
@@ -942,8 +940,7 @@ Namespace System.Data.SqlServerCe
                         ExpectOp(")")
                         If inner.Column IsNot Nothing OrElse inner.ColumnName <> "" OrElse inner.StrLit IsNot Nothing OrElse
                            inner.NumLit IsNot Nothing OrElse inner.Param IsNot Nothing Then Return inner
-                        Dim e As New Ex("(" & inner.Sql & ")", inner.Type)
-                        Return e
+                        Return New Ex("(" & inner.Sql & ")", inner.Type)
                     End If
                     Throw ParseError()
                 Case TK.Ident

@@ -596,8 +596,7 @@ Namespace KilometerStubs
         ''' <summary>Runs each statement of a text; result sets as COLMETADATA/ROW/DONE. Returns False after
         ''' an error (sent, with a final DONE when it is a batch); the caller then sends the final DONE.</summary>
         Private Function RunStatements(ByVal sql As String, ByVal pars As List(Of SqlCeParameter), ByVal w As TdsWriter, ByVal doneToken As Integer, ByVal isBatch As Boolean) As Boolean
-            Dim stmts As List(Of String) = SqlServerStandIn.SplitStatements(sql)
-            For Each stmt As String In stmts
+            For Each stmt As String In SqlServerStandIn.SplitStatements(sql)
                 Dim body As New TdsWriter
                 Try
                     RunOne(stmt, pars, body, doneToken)
