@@ -40,9 +40,9 @@ Namespace System.Data.SqlServerCe
             Return sc
         End Function
 
-        ''' <summary>Runs the remaining statements up to the next one that gives rows, and opens it.</summary>
         Friend CurrentSources As List(Of SqlCeTranslator.SourceColumn)
 
+        ''' <summary>Runs the remaining statements up to the next one that gives rows, and opens it.</summary>
         Friend Function NextQuery(ByRef columnTypes As List(Of String)) As SqliteDataReader
             While Position < Statements.Count
                 Dim st As SqlCeStatement = Statements(Position)
