@@ -727,15 +727,15 @@ Namespace System.Data.SqlServerCe
                 Next
                 Return "*"
             End If
-            Dim ex As Ex = ParseExpr()
+            Dim expr As Ex = ParseExpr()
             Dim aliasName As String = Nothing
             If Accept("AS") Then aliasName = Take().Value
-            res.Types.Add(ex.Type)
-            res.Sources.Add(ex.Column)
-            Dim name As String = If(aliasName, ex.ColumnName)
+            res.Types.Add(expr.Type)
+            res.Sources.Add(expr.Column)
+            Dim name As String = If(aliasName, expr.ColumnName)
             res.Names.Add(name)
-            Dim sql As String = ex.Sql
-            If aliasName IsNot Nothing OrElse ex.ColumnName = "" Then sql &= " AS " & QuoteIdent(name)
+            Dim sql As String = expr.Sql
+            If aliasName IsNot Nothing OrElse expr.ColumnName = "" Then sql &= " AS " & QuoteIdent(name)
             Return sql
         End Function
 
