@@ -13,6 +13,8 @@ Public Class F_Sync
 
     ' Tabelas com os dados do utilizador, os pais antes dos filhos; a chave de cada uma é a primeira coluna
     Private ReadOnly Tabelas() As String = {"Aux_TipInterv", "Aux_Combustivel", "Veiculos", "Abastecimentos", "Deslocacoes", "Despesas", "Revisoes", "RevTipInterv"}
+    ' Pai, filha e a coluna da filha que o refere, os pais antes dos filhos: as linhas de um pai apagado vão com ele
+    Private ReadOnly Filhas(,) As String = {{"Veiculos", "Abastecimentos", "ab_Veiculo"}, {"Veiculos", "Deslocacoes", "de_Veiculo"}, {"Deslocacoes", "Despesas", "desp_Desloc"}, {"Veiculos", "Revisoes", "re_Veiculo"}, {"Revisoes", "RevTipInterv", "rti_Revisao"}}
 
     Public Sub New()
         MyBase.New()
@@ -120,6 +122,8 @@ Public Class F_Sync
             Next
             Avancar()
         Next
+        Marcar(Origem)
+        Marcar(Destino)
         ' Os filhos antes dos pais
         For i As Integer = Tabelas.Length - 1 To 0 Step -1
             For Each Linha As Object() In LerLinhas(Destino, Tabelas(i), "", Colunas)
@@ -155,6 +159,8 @@ Public Class F_Sync
             Next
             Avancar()
         Next
+        Marcar(RenvotiaDBCE)
+        Marcar(RenvotiaDB)
         For i As Integer = Tabelas.Length - 1 To 0 Step -1
             Concluir(RenvotiaDBCE, Tabelas(i))
             Concluir(RenvotiaDB, Tabelas(i))
@@ -169,6 +175,15 @@ Public Class F_Sync
             Avancar()
         Next
         Comando(Ligacao, "DELETE FROM Actualizacoes")
+    End Sub
+
+    ' Marca del=1 as linhas cujo pai está marcado, para que Concluir as apague antes dele
+    Private Sub Marcar(ByVal Ligacao As DbConnection)
+        For i As Integer = 0 To Filhas.GetUpperBound(0)
+            For Each Linha As Object() In LerLinhas(Ligacao, Filhas(i, 0), " WHERE del = 1", Nothing)
+                Comando(Ligacao, "UPDATE " & Filhas(i, 1) & " SET del = 1 WHERE " & Filhas(i, 2) & " = @" & Filhas(i, 2), Filhas(i, 2), Linha(0))
+            Next
+        Next
     End Sub
 
     ' Apaga de vez as linhas marcadas del=1 e limpa as marcas ins/upd

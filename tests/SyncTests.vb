@@ -123,6 +123,30 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub SincronizarApagaDeVezOsRegistosMarcadosEOsQueDelesDependem()
+        Dim Fica As Guid = Guid.NewGuid, Apagado As Guid = Guid.NewGuid, ViagemApagada As Guid = Guid.NewGuid
+        NovoVeiculo(Fica, "Astra")
+        NovoVeiculo(Apagado, "Corsa")
+        For Each Viagem As Object() In New Object()() {New Object() {ViagemApagada, Fica, "Apagada"}, New Object() {Guid.NewGuid, Fica, "Fica"}, New Object() {Guid.NewGuid, Apagado, "Do apagado"}}
+            Executar("INSERT INTO Deslocacoes (de_Cod, de_Veiculo, de_Viagem, de_DataIni, de_KmIni, de_MilesIni, de_KmFim, de_MilesFim, ins) VALUES (?, ?, ?, ?, 600, 373, 900, 559, 1)", Viagem(0), Viagem(1), Viagem(2), New Date(2024, 3, 7))
+            Executar("INSERT INTO Despesas (desp_Cod, desp_Desloc, desp_Tipo, desp_Descricao, desp_Data, desp_Valor, ins) VALUES (?, ?, 0, ?, ?, 3.5, 1)", Guid.NewGuid, Viagem(0), Viagem(2), New Date(2024, 3, 7))
+        Next
+        Botao("pic_Sync_Click")
+        ' Os ecrãs marcam só a viagem e o veículo apagados, não as despesas e viagens que deles dependem
+        Executar("UPDATE Deslocacoes SET del=1, upd=0, ins=0 WHERE de_Cod = ?", ViagemApagada)
+        Executar("UPDATE Veiculos SET del=1, upd=0, ins=0 WHERE ve_Cod = ?", Apagado)
+
+        Botao("pic_Sync_Click")
+
+        For Each Lado As Func(Of String, Object) In New Func(Of String, Object)() {Function(s) PC(s), Function(s) Escalar(s)}
+            Assert.Equal(1, CInt(Lado("SELECT COUNT(*) FROM Veiculos")))
+            Assert.Equal(1, CInt(Lado("SELECT COUNT(*) FROM Deslocacoes")))
+            Assert.Equal(1, CInt(Lado("SELECT COUNT(*) FROM Despesas")))
+            Assert.Equal("Fica", Lado("SELECT desp_Descricao FROM Despesas"))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ApagarDeixaSoOsRegistosPorOmissao()
         NovoVeiculo(Guid.NewGuid, "Astra")
         Botao("pic_Enviar_Click")
